@@ -1,0 +1,322 @@
+namespace Dbasic
+{
+public class b4p
+{
+    private Other Other;
+    private EnhancedControls.CEnhancedForm __main_frmtransitview;
+    private EnhancedControls.CEnhancedImageButton __main_labview;
+    private EnhancedControls.CEnhancedTextBox __main_txtzt;
+    private EnhancedControls.CEnhancedCombo __main_cmbgmew;
+    private EnhancedControls.CEnhancedNumUpDown __main_numlondeg;
+    private EnhancedControls.CEnhancedNumUpDown __main_numlonmin;
+    private EnhancedControls.CEnhancedNumUpDown __main_numlonsec;
+    private EnhancedControls.CEnhancedCombo __main_cmbgmns;
+    private EnhancedControls.CEnhancedNumUpDown __main_numlatdeg;
+    private EnhancedControls.CEnhancedNumUpDown __main_numlatmin;
+    private EnhancedControls.CEnhancedNumUpDown __main_numlatsec;
+    private EnhancedControls.CEnhancedNumUpDown __main_numsv;
+    private EnhancedControls.CEnhancedForm __main_frmexo;
+    private EnhancedControls.CEnhancedTimer __main_timerreg;
+    private EnhancedControls.CEnhancedMenu __main_mnusavegskyplacemark;
+    private object var__main_loc;
+    public System.Drawing.Color transColor;
+    public System.Drawing.SolidBrush foreBrush;
+    private string var__main_rad;
+    private string var__main_exo_de;
+    private string var__main_s_sp;
+    private string var__main_ho;
+    private string var__main_e;
+    private string var__main_r_sol_au;
+    private string var__main_r_sol;
+    private string var__main_jd;
+    private string var__main_p_in;
+    private string var__main_p_rd;
+    private string var__main_pi2;
+    private string var__main_p_td;
+    private string var__main_s_rd;
+    private string var__main_pi4;
+    private string var__main_r_jup;
+    private string var__main_exo_ra;
+    private string var__main_az;
+    private string var__main_p_n;
+    private string var__main_p_m;
+    private string var__main_p_a;
+    private string var__main_l_sun;
+    private string var__main_s_m;
+    private string var__main_pe;
+    private string var__main_b_sun;
+    private string var__main_exocount;
+    private string var__main_r_sun;
+    public static System.Globalization.CultureInfo cul;
+    string __main_butttransitview_click()
+    {
+        string result = "";
+        string s3 = "";
+        string s5 = "";
+        string s6 = "";
+        try
+        {
+            // Scale factor 50: a star radius of 1 (in the units held by s_rd) is drawn 50 pixels
+            // wide on each side, so s_rd = 1.2 gives a 120 px wide disc. s6 is the drawn star
+            // radius in pixels.
+            s6 = (((var__main_s_rd) == "" ? 0 : double.Parse(var__main_s_rd, cul)) * 50).ToString(cul);
+            // Vertical offset of the planet from the star centre: star pixel radius times
+            // cos(inclination). The inclination is held in degrees and divided by var__main_rad to
+            // turn it into radians, so at 90° the planet crosses the centre and at 85° with s6 =
+            // 60 it sits about 5 px below.
+            s5 = (((s6) == "" ? 0 : double.Parse(s6, cul)) * System.Math.Cos(((var__main_p_in) == "" ? 0 : double.Parse(var__main_p_in, cul)) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            // Planet pixel radius uses the same 50 px per solar radius scale: planet km radius
+            // (p_rd * r_jup) divided by r_sol. If r_sol is empty it parses as 0, the division
+            // gives infinity, and the (int) cast in the circle call does not yield a usable size.
+            s3 = (50 / ((var__main_r_sol) == "" ? 0 : double.Parse(var__main_r_sol, cul)) * ((var__main_p_rd) == "" ? 0 : double.Parse(var__main_p_rd, cul)) * ((var__main_r_jup) == "" ? 0 : double.Parse(var__main_r_jup, cul))).ToString(cul);
+            __main_labview.Text = " Transit View of " + var__main_p_n;
+            // Filled black rectangle over the whole 240x270 canvas clears the previous view before
+            // drawing. Without it, images from earlier planets stay visible.
+            __main_frmtransitview.line(__main_frmtransitview.graphics, 0, 0, 240, 270, System.Drawing.Color.FromArgb(-16777216), true, true);
+            // The star image file is chosen by the first character of the spectral type, e.g.
+            // "G2V" loads "star-G.jpg". An empty s_sp makes SubString fail, and the catch below
+            // reports it.
+            __main_frmtransitview.drawImage(__main_frmtransitview.graphics, Other.GetBitmapFromString("star-" + Other.SubString(var__main_s_sp, 0, 1) + ".jpg"), (int)(120 - ((s6) == "" ? 0 : double.Parse(s6, cul))), (int)(130 - ((s6) == "" ? 0 : double.Parse(s6, cul))), (int)(120 + ((s6) == "" ? 0 : double.Parse(s6, cul))), (int)(130 + ((s6) == "" ? 0 : double.Parse(s6, cul))));
+            // The planet is drawn as a filled, nearly black disc centred horizontally on the star
+            // (x = 120) and shifted down by the impact offset s5.
+            __main_frmtransitview.circle(__main_frmtransitview.graphics, 120, (int)(130 + ((s5) == "" ? 0 : double.Parse(s5, cul))), (int)((s3) == "" ? 0 : double.Parse(s3, cul)), System.Drawing.Color.FromArgb((int)(double)System.Drawing.Color.FromArgb(4, 4, 4).ToArgb()), true);
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Duration: " + __main_min2time(var__main_p_td), 8, 5, 23, 400, 400, System.Drawing.Color.FromArgb(-1));
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Inclination: " + var__main_p_in + '°'.ToString(cul), 8, 5, 36, 400, 400, System.Drawing.Color.FromArgb(-1));
+            // The depth shown is (planet radius / star radius) times 2 times 100, so it grows
+            // linearly with the radius ratio. Example: ratio 0.1 gives 20%.
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Depth: " + System.Math.Round(((var__main_p_rd) == "" ? 0 : double.Parse(var__main_p_rd, cul)) * ((var__main_r_jup) == "" ? 0 : double.Parse(var__main_r_jup, cul)) / (((var__main_s_rd) == "" ? 0 : double.Parse(var__main_s_rd, cul)) * ((var__main_r_sol) == "" ? 0 : double.Parse(var__main_r_sol, cul))) * new DDouble(2) * 100, 3).ToString(cul) + "%", 8, 155, 23, 400, 400, System.Drawing.Color.FromArgb(-1));
+            // Geometric transit probability is R_star / a as a percentage. r_sol_au turns solar
+            // radii into AU so the units match p_a. Example: 1 solar radius (about 0.00465 AU) at
+            // a = 0.05 AU gives 9.3%.
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Geom: " + System.Math.Round(((var__main_r_sol_au) == "" ? 0 : double.Parse(var__main_r_sol_au, cul)) * ((var__main_s_rd) == "" ? 0 : double.Parse(var__main_s_rd, cul)) / ((var__main_p_a) == "" ? 0 : double.Parse(var__main_p_a, cul)) * 100, 3).ToString(cul) + "%", 8, 155, 36, 400, 400, System.Drawing.Color.FromArgb(-1));
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "PLANET", 8, 5, 209, 400, 400, System.Drawing.Color.FromArgb(-1));
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "r = " + (((var__main_p_rd) == "" ? 0 : double.Parse(var__main_p_rd, cul)) * ((var__main_r_jup) == "" ? 0 : double.Parse(var__main_r_jup, cul))).ToString("N0".ToLower(cul), cul) + "km", 8, 5, 222, 400, 400, System.Drawing.Color.FromArgb(-1));
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "M = " + var__main_p_m + "Mj", 8, 5, 235, 400, 400, System.Drawing.Color.FromArgb(-1));
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "P = " + var__main_pe + "d", 8, 5, 248, 400, 400, System.Drawing.Color.FromArgb(-1));
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "STAR", 8, 140, 222, 400, 400, System.Drawing.Color.FromArgb(-1));
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "r = " + (((var__main_s_rd) == "" ? 0 : double.Parse(var__main_s_rd, cul)) * ((var__main_r_sol) == "" ? 0 : double.Parse(var__main_r_sol, cul))).ToString("N0".ToLower(cul), cul) + "km", 8, 140, 235, 400, 400, System.Drawing.Color.FromArgb(-1));
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "M = " + var__main_s_m + "Ms", 8, 140, 248, 400, 400, System.Drawing.Color.FromArgb(-1));
+            // Black is set as the transparent colour, so the cleared background of the fore layer
+            // lets the form beneath show through.
+            foreBrush.Color = transColor = System.Drawing.Color.FromArgb(-16777216);
+            __main_frmtransitview.ForeLayer = bool.Parse("true".ToLower(cul));
+            __main_frmtransitview.show();
+            result = "";
+        }
+        catch (System.Exception e) {
+            ShowError(e, "__main_butttransitview_click");
+            result = "";
+        }
+        return result;
+    }
+    string __main_timerreg_tick()
+    {
+        string result;
+        try
+        {
+            // The timer is stopped while the modal reminder is open. Otherwise further ticks would
+            // stack more message boxes, and it is restarted only after OK.
+            __main_timerreg.Enabled = bool.Parse("false".ToLower(cul));
+            System.Windows.Forms.MessageBox.Show("Please register Keigai.\r\nhttp://www.keigai-register.example/pocket/keigai.html", " Unregistered Software", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information, System.Windows.Forms.MessageBoxDefaultButton.Button1).ToString(cul);
+            __main_timerreg.Enabled = bool.Parse("true".ToLower(cul));
+            result = "";
+        }
+        catch (System.Exception e) {
+            ShowError(e, "__main_timerreg_tick");
+            result = "";
+        }
+        return result;
+    }
+    /// <summary>
+    /// Turns decimal hours into "hh:mm". Minutes are truncated, not rounded: 2.999 gives "02:59".
+    /// Negative input gives a negative hour part, because Floor rounds down.
+    /// </summary>
+    string __main_hours2hhmm(string var__main_x)
+    {
+        string result = "";
+        string s2 = "";
+        string s3 = "";
+        string s4 = "";
+        string s5 = "";
+        try
+        {
+            s2 = System.Math.Floor(((var__main_x) == "" ? 0 : double.Parse(var__main_x, cul))).ToString(cul);
+            s5 = ((((var__main_x) == "" ? 0 : double.Parse(var__main_x, cul)) - ((s2) == "" ? 0 : double.Parse(s2, cul))) * 60).ToString(cul);
+            // The lowercased format "d2" starts with 'd', so both parts always take the integer
+            // branch and are zero-padded to two digits.
+            s3 = ((((s4 = "D2".ToLower(cul))[0] == 'd') ? ((int)((s2) == "" ? 0 : double.Parse(s2, cul))).ToString(s4, cul) : ((s2) == "" ? 0 : double.Parse(s2, cul)).ToString(s4, cul)) + ":" + ((((s4 = "D2".ToLower(cul))[0] == 'd') ? ((int)((s5) == "" ? 0 : double.Parse(s5, cul))).ToString(s4, cul) : ((s5) == "" ? 0 : double.Parse(s5, cul)).ToString(s4, cul))));
+            result = (s3);
+        }
+        catch (System.Exception e) {
+            ShowError(e, "__main_hours2hhmm");
+            result = "";
+        }
+        return result;
+    }
+    /// <summary>
+    /// Copies the location dialog into var__main_loc. The slot order must stay fixed: E/W index,
+    /// longitude d/m/s, N/S index, latitude d/m/s, time zone text, and the value of numsv.
+    /// var__main_loc has to be a string array of at least 10 elements, or the cast or indexing
+    /// throws.
+    /// </summary>
+    string __main_frmlocation_close()
+    {
+        string result;
+        try
+        {
+            ((string[])var__main_loc)[0] = ((System.Windows.Forms.ListControl)__main_cmbgmew).SelectedIndex.ToString(cul);
+            ((string[])var__main_loc)[1] = __main_numlondeg.Value.ToString(cul);
+            ((string[])var__main_loc)[2] = __main_numlonmin.Value.ToString(cul);
+            ((string[])var__main_loc)[3] = __main_numlonsec.Value.ToString(cul);
+            ((string[])var__main_loc)[4] = ((System.Windows.Forms.ListControl)__main_cmbgmns).SelectedIndex.ToString(cul);
+            ((string[])var__main_loc)[5] = __main_numlatdeg.Value.ToString(cul);
+            ((string[])var__main_loc)[6] = __main_numlatmin.Value.ToString(cul);
+            ((string[])var__main_loc)[7] = __main_numlatsec.Value.ToString(cul);
+            ((string[])var__main_loc)[8] = ((System.Windows.Forms.Control)__main_txtzt).Text;
+            ((string[])var__main_loc)[9] = __main_numsv.Value.ToString(cul);
+            // Runs after every field is stored, so the derived location uses the complete new set
+            // and never a mix of old and new values.
+            __main_computelocation();
+            result = "";
+        }
+        catch (System.Exception e) {
+            ShowError(e, "__main_frmlocation_close");
+            result = "";
+        }
+        return result;
+    }
+    string __main_ni_click()
+    {
+        try
+        {
+            __main_frmexo.show();
+            return "";
+        }
+        catch (System.Exception e) {
+            ShowError(e, "__main_ni_click");
+            return "";
+        }
+    }
+    /// <summary>
+    /// Returns "altitude/azimuth°/airmass" for the time var__main_x. var__main_x is multiplied by
+    /// 86,400,000 and then by 10,000 before being passed to __main_juliandate. With days as input,
+    /// that gives 100-ns ticks, e.g. 1 becomes 864,000,000,000.
+    /// </summary>
+    string __main_addaltitude(string var__main_x)
+    {
+        string result = "";
+        string s3 = "";
+        string s5 = "";
+        try
+        {
+            double s4 = ((var__main_x) == "" ? 0 : double.Parse(var__main_x, cul)) * 86400000 * 10000;
+            // Order matters: the Julian date has to be set before azimuth, because __main_azimuth
+            // reads it to fill var__main_ho and var__main_az.
+            __main_juliandate(s4.ToString(cul));
+            __main_azimuth(var__main_exo_ra, var__main_exo_de);
+            // Airmass is sec(zenith distance). pi4 minus ho is taken as the zenith angle, so at
+            // 30° altitude the result is 2.0.
+            double s6 = System.Math.Round(1 / System.Math.Cos(((var__main_pi4) == "" ? 0 : double.Parse(var__main_pi4, cul)) - ((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul))), 1);
+            s3 = (s6).ToString(cul);
+            // Below about 0.08 rad (about 4.6°) the secant is shown as "-", since near the horizon
+            // it grows without bound and turns negative below it.
+            if (((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul)) < 0.08)
+            {
+                s3 = "-";
+            }
+            // "n1" does not start with 'd', so the double branch is always used. Altitude and
+            // azimuth are converted from radians to degrees with one decimal.
+            result = ((((s5 = "N1".ToLower(cul))[0] == 'd') ? ((int)(((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(s5, cul) : (((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul))).ToString(s5, cul)) + "/" + ((((s5 = "N1".ToLower(cul))[0] == 'd') ? ((int)(((var__main_az) == "" ? 0 : double.Parse(var__main_az, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(s5, cul) : (((var__main_az) == "" ? 0 : double.Parse(var__main_az, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul))).ToString(s5, cul))) + '°'.ToString(cul) + "/" + s3);
+        }
+        catch (System.Exception e) {
+            ShowError(e, "__main_addaltitude");
+            result = "";
+        }
+        return result;
+    }
+    string __main_sunposition()
+    {
+        string result = "";
+        string s2 = "";
+        try
+        {
+            // Time in Julian years from J2000 (JD 2451545). The small constant shifts the epoch by
+            // about 64 seconds.
+            s2 = ((((var__main_jd) == "" ? 0 : double.Parse(var__main_jd, cul)) - 2451545 + 0.00074074) / 365.25).ToString(cul);
+            // Mean longitude of the Sun in degrees, followed by a series of periodic corrections.
+            // Each argument is in degrees and is divided by var__main_rad before Sin.
+            var__main_l_sun = (280.4603 + 360.00769 * ((s2) == "" ? 0 : double.Parse(s2, cul))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + (1.9146 - 5E-05 * ((s2) == "" ? 0 : double.Parse(s2, cul))) * System.Math.Sin((359.991 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 357.538) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.02 * System.Math.Sin((719.981 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 355.05) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0048 * System.Math.Sin((19.341 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 234.95) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.002 * System.Math.Sin((329.64 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 247.1) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0018 * System.Math.Sin((4452.67 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 297.8) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0018 * System.Math.Sin((0.2 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 251.3) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0015 * System.Math.Sin((450.37 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 343.2) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0013 * System.Math.Sin((225.18 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 81.4) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0008 * System.Math.Sin((659.29 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 132.5) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0007 * System.Math.Sin((90.38 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 153.3) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0007 * System.Math.Sin((30.35 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 206.8) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0006 * System.Math.Sin((337.18 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 29.8) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0005 * System.Math.Sin((1.5 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 207.4) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0005 * System.Math.Sin((22.81 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 291.2) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0004 * System.Math.Sin((315.56 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 234.9) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0004 * System.Math.Sin((299.3 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 157.3) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0004 * System.Math.Sin((720.02 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 21.1) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0003 * System.Math.Sin((1079.97 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 352.5) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + 0.0003 * System.Math.Sin((44.43 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 329.7) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            // __main_ang reduces the longitude before it is turned into radians. If the result is
+            // still negative, pi2 is added, so longitude ends in [0, 2π).
+            var__main_l_sun = ((double.Parse(__main_ang(var__main_l_sun), cul)) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul))).ToString(cul);
+            if (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) < 0)
+            {
+                var__main_l_sun = (((var__main_l_sun) == "" ? 0 : double.Parse(var__main_l_sun, cul)) + ((var__main_pi2) == "" ? 0 : double.Parse(var__main_pi2, cul))).ToString(cul);
+            }
+            // The Sun's ecliptic latitude is taken as zero.
+            var__main_b_sun = "0";
+            // The distance correction terms are summed like the longitude terms. The constant term
+            // uses sin(90°) = 1, so it adds a fixed 3E-05.
+            var__main_r_sun = ((0.007256 - 2E-07 * ((s2) == "" ? 0 : double.Parse(s2, cul))) * System.Math.Sin((359.991 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 267.54) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_r_sun = (((var__main_r_sun) == "" ? 0 : double.Parse(var__main_r_sun, cul)) + 9.1E-05 * System.Math.Sin((719.98 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 265.1) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_r_sun = (((var__main_r_sun) == "" ? 0 : double.Parse(var__main_r_sun, cul)) + 3E-05 * System.Math.Sin(90 / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_r_sun = (((var__main_r_sun) == "" ? 0 : double.Parse(var__main_r_sun, cul)) + 1.3E-05 * System.Math.Sin((4452.67 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 27.8) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_r_sun = (((var__main_r_sun) == "" ? 0 : double.Parse(var__main_r_sun, cul)) + 7E-06 * System.Math.Sin((450.4 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 254) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            var__main_r_sun = (((var__main_r_sun) == "" ? 0 : double.Parse(var__main_r_sun, cul)) + 7E-06 * System.Math.Sin((329.6 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 156) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
+            // The summed correction is multiplied by 10 and then stored. Later readers use this
+            // scaled value.
+            var__main_r_sun = ((10 * (new DDouble((var__main_r_sun) == "" ? 0 : double.Parse(var__main_r_sun, cul)))).ToString(cul));
+            result = "";
+        }
+        catch (System.Exception e) {
+            ShowError(e, "__main_sunposition");
+            result = "";
+        }
+        return result;
+    }
+    string __main_buttnext_click()
+    {
+        string result;
+        try
+        {
+            // Moves to the next planet and clamps at exocount, so repeated Next on the last entry
+            // reloads the same entry and never goes past the end.
+            var__main_e = (((var__main_e) == "" ? 0 : double.Parse(var__main_e, cul)) + 1).ToString(cul);
+            if (((var__main_e) == "" ? 0 : double.Parse(var__main_e, cul)) > ((var__main_exocount) == "" ? 0 : double.Parse(var__main_exocount, cul)))
+            {
+                var__main_e = var__main_exocount;
+            }
+            // The data has to load before drawing and before relabelling the menu, because both
+            // read var__main_p_n and the planet fields that __main_getdata fills.
+            __main_getdata();
+            __main_drawimage();
+            __main_mnusavegskyplacemark.Text = "Save [" + var__main_p_n + "] for GSky";
+            result = "";
+        }
+        catch (System.Exception e) {
+            ShowError(e, "__main_buttnext_click");
+            result = "";
+        }
+        return result;
+    }
+}
+}
