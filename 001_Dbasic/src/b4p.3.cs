@@ -1,53 +1,8 @@
 namespace Dbasic
 {
-public class b4p
+public partial class b4p
 {
-    private Other Other;
-    private EnhancedControls.CEnhancedForm __main_frmtransitview;
-    private EnhancedControls.CEnhancedImageButton __main_labview;
-    private EnhancedControls.CEnhancedTextBox __main_txtzt;
-    private EnhancedControls.CEnhancedCombo __main_cmbgmew;
-    private EnhancedControls.CEnhancedNumUpDown __main_numlondeg;
-    private EnhancedControls.CEnhancedNumUpDown __main_numlonmin;
-    private EnhancedControls.CEnhancedNumUpDown __main_numlonsec;
-    private EnhancedControls.CEnhancedCombo __main_cmbgmns;
-    private EnhancedControls.CEnhancedNumUpDown __main_numlatdeg;
-    private EnhancedControls.CEnhancedNumUpDown __main_numlatmin;
-    private EnhancedControls.CEnhancedNumUpDown __main_numlatsec;
-    private EnhancedControls.CEnhancedNumUpDown __main_numsv;
-    private EnhancedControls.CEnhancedForm __main_frmexo;
-    private EnhancedControls.CEnhancedTimer __main_timerreg;
-    private EnhancedControls.CEnhancedMenu __main_mnusavegskyplacemark;
-    private object var__main_loc;
-    public System.Drawing.Color transColor;
-    public System.Drawing.SolidBrush foreBrush;
-    private string var__main_rad;
-    private string var__main_exo_de;
-    private string var__main_s_sp;
-    private string var__main_ho;
-    private string var__main_e;
-    private string var__main_r_sol_au;
-    private string var__main_r_sol;
-    private string var__main_jd;
-    private string var__main_p_in;
-    private string var__main_p_rd;
-    private string var__main_pi2;
-    private string var__main_p_td;
-    private string var__main_s_rd;
-    private string var__main_pi4;
-    private string var__main_r_jup;
-    private string var__main_exo_ra;
-    private string var__main_az;
-    private string var__main_p_n;
-    private string var__main_p_m;
-    private string var__main_p_a;
-    private string var__main_l_sun;
-    private string var__main_s_m;
-    private string var__main_pe;
-    private string var__main_b_sun;
-    private string var__main_exocount;
-    private string var__main_r_sun;
-    public static System.Globalization.CultureInfo cul;
+    public static System.Globalization.CultureInfo cul = System.Globalization.CultureInfo.InvariantCulture;
     string __main_butttransitview_click()
     {
         string result = "";

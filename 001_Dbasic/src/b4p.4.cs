@@ -4,9 +4,7 @@ using System.Text;
 using System.Windows.Forms;
 using System.Drawing;
 using Dbasic;
-using Dbasic.DB;
 using Dbasic.EnhancedControls;
-using Dbasic.Graphics;
 
 namespace Dbasic {
 	public partial class b4p {

@@ -3,14 +3,6 @@ namespace Dbasic
 public partial class b4p
 {
 /// <summary>
-/// Empty text counts as zero, so blank catalogue fields and empty settings become 0 instead of
-/// throwing; any other text must parse under cul.
-/// </summary>
-double ToNumber(string value)
-{
-return value == "" ? 0d : double.Parse(value, cul);
-}
-/// <summary>
 /// Downloads the address in u and copies it byte by byte into file f under b4pdir.
 /// </summary>
 string __main_getimage(string var__main_u, string var__main_f)

@@ -2,7 +2,6 @@ using System;
 using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.IO;
-using Microsoft.WindowsCE.Forms;
 using System.Windows.Forms;
 using Dbasic.EnhancedControls;
 using Dbasic;
@@ -431,7 +430,7 @@ namespace Dbasic
 					__main_sunposition();
 					var__main_s_timef = (((var__main_s_ki == "") ? 0 : double.Parse(var__main_s_ki, cul)) + double.Parse(__main_hjd2jd(), cul) + ((var__main_deltat == "") ? 0 : double.Parse(var__main_deltat, cul))).ToString(cul);
 					var__main_s_et = __main_jddatetime(var__main_s_timef, "1") + " LT    "; // List of transits, adding local time
-					var__main_s_et = var__main_s_et + __main_addaltitude((((var__main_s_timef == "") ? 0 : double.Parse(var__main_s_timef, cul)) + ((var__main_deltat == "") ? 0 : double.Parse(var__main_deltat, cul))).ToString(cul));
+					var__main_s_et = var__main_s_et + __main_addaltitude((((var__main_s_timef == "") ? 0 : double.Parse(var__main_s_timef, cul)) - 1721425.5).ToString(cul));
 					__main_lstb.Items.Add(var__main_s_et);
 					{
 						double var_next = var_ki + var_step;

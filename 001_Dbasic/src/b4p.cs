@@ -228,7 +228,7 @@ namespace Dbasic
 		private object var__main_objfile;
 		private object var__main_dis;
 		private object var__main_controls;
-		private object var__main_pc;
+		private string[] var__main_pc;
 		private object var__main_buffer;
 		private static void Main(string[] args)
 			{
@@ -387,13 +387,14 @@ namespace Dbasic
 				dateFormat = "MM/dd/yyyy";
 				timeFormat = "HH:mm";
 				tdRunning = System.Threading.Thread.CurrentThread;
-				// CodeBase comes back as a "file:\" URI-style path. The 6-character prefix is
-				// stripped below to leave a plain directory.
+				// CodeBase comes back as a URI-style path, "file:\C:\..." on Windows and "file:/..."
+				// under Mono. The "file:" prefix and a backslash after it are stripped below to
+				// leave a plain directory.
 				b4pdir = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase);
 				cPPC = "true";
-				if (b4pdir.StartsWith("file:\\"))
+				if (b4pdir.StartsWith("file:"))
 					{
-					b4pdir = b4pdir.Remove(0,6);
+					b4pdir = b4pdir.Remove(0,5).TrimStart('\\');
 					// Only a desktop run, meaning a stripped file path on a platform other than
 					// Windows CE, switches cPPC to "false". The about box uses it to pick its
 					// title.
