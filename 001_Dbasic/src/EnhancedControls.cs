@@ -481,12 +481,17 @@ namespace Dbasic.EnhancedControls
 
 		/// <summary>
 		/// Adds a row for each line of the file. The first line is skipped when it is a header;
-		/// with createColumns it names the new columns, which are "Column1", "Column2" ... when
-		/// the file has no header.
+		/// with createColumns the table's columns are replaced by the file's, named by the header
+		/// or "Column1", "Column2" ... when the file has none.
 		/// </summary>
 		public void LoadCSV(string file, char sep, bool headerExist, bool createColumns)
 		{
 			string[] lines = File.ReadAllLines(file, System.Text.Encoding.UTF8);
+			if (createColumns)
+			{
+				dataTable.Columns.Clear();
+				TableStyles[0].GridColumnStyles.Clear();
+			}
 			for (int i = 0; i < lines.Length; i++)
 			{
 				string[] fields = lines[i].Split(sep);
