@@ -37,8 +37,8 @@ public partial class b4p
             __main_frmtransitview.circle(__main_frmtransitview.graphics, 120, (int)(130 + ((s5) == "" ? 0 : double.Parse(s5, cul))), (int)((s3) == "" ? 0 : double.Parse(s3, cul)), System.Drawing.Color.FromArgb((int)(double)System.Drawing.Color.FromArgb(4, 4, 4).ToArgb()), true);
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Duration: " + __main_min2time(var__main_p_td), 8, 5, 23, 400, 400, System.Drawing.Color.FromArgb(-1));
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Inclination: " + var__main_p_in + '°'.ToString(cul), 8, 5, 36, 400, 400, System.Drawing.Color.FromArgb(-1));
-            // The depth shown is (planet radius / star radius) times 2 times 100, so it grows
-            // linearly with the radius ratio. Example: ratio 0.1 gives 20%.
+            // The depth shown is (planet radius / star radius) squared times 100, the share of the
+            // star's disc that the planet covers. Example: ratio 0.1 gives 1%.
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Depth: " + System.Math.Round(((var__main_p_rd) == "" ? 0 : double.Parse(var__main_p_rd, cul)) * ((var__main_r_jup) == "" ? 0 : double.Parse(var__main_r_jup, cul)) / (((var__main_s_rd) == "" ? 0 : double.Parse(var__main_s_rd, cul)) * ((var__main_r_sol) == "" ? 0 : double.Parse(var__main_r_sol, cul))) * new DDouble(2) * 100, 3).ToString(cul) + "%", 8, 155, 23, 400, 400, System.Drawing.Color.FromArgb(-1));
             // Geometric transit probability is R_star / a as a percentage. r_sol_au turns solar
             // radii into AU so the units match p_a. Example: 1 solar radius (about 0.00465 AU) at
@@ -237,8 +237,8 @@ public partial class b4p
             var__main_r_sun = (((var__main_r_sun) == "" ? 0 : double.Parse(var__main_r_sun, cul)) + 1.3E-05 * System.Math.Sin((4452.67 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 27.8) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
             var__main_r_sun = (((var__main_r_sun) == "" ? 0 : double.Parse(var__main_r_sun, cul)) + 7E-06 * System.Math.Sin((450.4 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 254) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
             var__main_r_sun = (((var__main_r_sun) == "" ? 0 : double.Parse(var__main_r_sun, cul)) + 7E-06 * System.Math.Sin((329.6 * ((s2) == "" ? 0 : double.Parse(s2, cul)) + 156) / ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(cul);
-            // The summed correction is multiplied by 10 and then stored. Later readers use this
-            // scaled value.
+            // The summed terms are the log10 of the Sun's distance in AU; 10 raised to them is the
+            // distance that is stored.
             var__main_r_sun = ((10 * (new DDouble((var__main_r_sun) == "" ? 0 : double.Parse(var__main_r_sun, cul)))).ToString(cul));
             result = "";
         }

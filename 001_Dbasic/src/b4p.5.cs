@@ -174,12 +174,12 @@ namespace Dbasic {
             string result;
             try {
                 __main_albedo = "0.5";
-                // Factor (1 - albedo) * 0.25 / 1.414. With albedo 0.5 this is 0.5 * 0.25 / 1.414,
-                // about 0.0884. It is stored as a string and parsed again in the next two lines.
+                // Factor (1 - albedo)^0.25 / 1.414. With albedo 0.5 this is 0.5^0.25 / 1.414, about
+                // 0.595. It is stored as a string and parsed again in the next two lines.
                 __main_sfcst = ((1 - (__main_albedo == "" ? 0 : double.Parse(__main_albedo, cul))) * new DDouble(0.25) / 1.414).ToString(cul);
                 // Aphelion temperature uses distance a*(1+e). The expression is sfcst *
-                // (R_star*r_sol_au / (a*(1+e))) * 0.5 * Teff. Note that the 0.5 multiplies the
-                // ratio here and is not used as an exponent. An empty semi-major axis parses as 0
+                // (R_star*r_sol_au / (a*(1+e)))^0.5 * Teff, that is Teff * (R/2a)^0.5 *
+                // (1 - albedo)^0.25. An empty semi-major axis parses as 0
                 // and makes the divisor 0, so the result comes out as Infinity rather than
                 // throwing.
                 var__main_tem_a = ((__main_sfcst == "" ? 0 : double.Parse(__main_sfcst, cul)) * ((var__main_s_r == "" ? 0 : double.Parse(var__main_s_r, cul)) * (var__main_r_sol_au == "" ? 0 : double.Parse(var__main_r_sol_au, cul)) / ((var__main_p_a == "" ? 0 : double.Parse(var__main_p_a, cul)) * (1 + (var__main_p_e == "" ? 0 : double.Parse(var__main_p_e, cul)))) * new DDouble(0.5)) * (var__main_s_tf == "" ? 0 : double.Parse(var__main_s_tf, cul))).ToString(cul);

@@ -639,7 +639,7 @@ namespace Dbasic
 			m1 += "Oklo Corporation (transitsearch)\r\n\r\n";
 			m1 += "Star images courtesy\r\n";
 			m1 += "Digitized Sky Survey\r\n";
-			// The logo is drawn at 15,15 with a size of 47×47 on the form's drawing surface,
+			// The logo is drawn stretched from 15,15 to 47,47 on the form's drawing surface,
 			// before the form is shown.
 			__main_frmabout.drawImage(__main_frmabout.graphics,Other.GetBitmapFromString("keigai.gif"),15,15,47,47);
 			__main_lababout.Text = m1;

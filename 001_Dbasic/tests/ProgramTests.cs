@@ -19,6 +19,7 @@ public class ProgramTests
 	{
 		Run(main =>
 		{
+			Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), form => form.Modal);
 			Assert.Equal(14, Field<Listview>(main, "__main_lv1").RowCount);
 			Assert.Equal(4, Field<CEnhancedCombo>(main, "__main_cmbtransit").Items.Count);
 			Assert.Same(main.htControls["__main_frmexo"], main.mainForm);
