@@ -12,7 +12,7 @@ runner=${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools
 log=$(mktemp)
 status=0
 for tests in 001_Dbasic/tests/bin/Debug/net48/KeigaiTests.dll 002_talleVextalleVex/tests/bin/Debug/net48/ListviewTests.dll; do
-  MONO_IOMAP=all xvfb-run -a mono "$runner" "$tests" -noshadow -parallel none 2>&1 | tee -a "$log" || status=1
+  MONO_IOMAP=all timeout 900 xvfb-run -a mono "$runner" "$tests" -noshadow -parallel none 2>&1 | tee -a "$log" || status=1
 done
 # The runner's summary lines: "Total: 18, Errors: 0, Failed: 0, Skipped: 0, ..."
 grep -o 'Total: [0-9]*, Errors: [0-9]*, Failed: [0-9]*, Skipped: [0-9]*' "$log" | tr -dc '0-9,\n' |
