@@ -343,6 +343,11 @@ Public Class Listview
         End If
 
     End Sub
+    Private Sub LV_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LV.VisibleChanged
+        ' LV's handle is made before its window shows (MultiSelect), so lay it out again to show the header.
+        LV.BeginUpdate()
+        LV.EndUpdate()
+    End Sub
     Public Sub LoadCSV(ByVal fileName As String, ByVal sep As Char, _
        ByVal headerExist As Boolean, ByVal createColumns As Boolean)
 

@@ -121,6 +121,25 @@ Public Class ListviewTests
     End Sub
 
     <Fact>
+    Public Sub ShowsItsColumnHeaderOnceItsWindowOpens()
+        Dim window As New Form With {.StartPosition = FormStartPosition.Manual, .Location = Point.Empty}
+        Dim lv = New talleVex.talleVex.Listview(window, 0, 0, 200, 100)
+        lv.AddColumn("Name", 200, 0, True, "nvarchar(20)")
+        lv.AddRow("a")
+        window.Show()
+        For i = 1 To 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(25)
+        Next
+        ' The header's blank right part, not the items' white behind it.
+        Using shot As New Bitmap(1, 1)
+            Graphics.FromImage(shot).CopyFromScreen(lv.ControlRef.PointToScreen(New Point(150, 8)), Point.Empty, shot.Size)
+            Assert.NotEqual(lv.ControlRef.BackColor.ToArgb(), shot.GetPixel(0, 0).ToArgb())
+        End Using
+        window.Close()
+    End Sub
+
+    <Fact>
     Public Sub SelectsRowsAndRaisesItsEvents()
         Dim lv = Planets()
         Dim events As New List(Of String)
