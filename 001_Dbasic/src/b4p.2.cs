@@ -152,8 +152,9 @@ namespace Dbasic {
 						{
 							var__main_g = Math.Floor(double.Parse(Other.SubString(var__main_x,0,3), cul)).ToString(cul);
 							// For negative degrees, minutes and seconds are subtracted so the
-							// whole value stays negative. For example, -12:30:00 gives -12.5.
-							if ((var__main_g=="" 		? 0d : double.Parse(var__main_g, cul)) < 0) {
+							// whole value stays negative. For example, -12:30:00 gives -12.5, and
+							// -00:30:00, whose degrees floor to 0, gives -0.5 by its sign.
+							if (LCompareEqual(Other.SubString(var__main_x,0,1), "-")) {
 								{
 									return (Math.Floor(double.Parse(Other.SubString(var__main_x,0,3), cul))-double.Parse(Other.SubString(var__main_x,4,2), cul)/60-double.Parse(Other.SubString(var__main_x,7,2), cul)/3600).ToString(cul);
 								}
@@ -188,8 +189,8 @@ namespace Dbasic {
 				{
 					var__main_ang = (Math.Sin((var__main_de==""?0d:double.Parse(var__main_de, cul)))/Math.Cos((var__main_gb==""?0d:double.Parse(var__main_gb, cul)))).ToString(cul);
 					// When |sin(de)/cos(gb)| exceeds 0.99, the object is treated as circumpolar or
-					// never rising. This also keeps Acos below from receiving an argument outside
-					// -1..1, which would give NaN.
+					// never rising. Just below that limit the altitude term can still take the
+					// argument of Acos below out of -1..1, so it is held at the nearer end there.
 					if (Math.Abs((var__main_ang=="" 	? 0d : double.Parse(var__main_ang, cul))) > 0.99) {
 						{
 							var__main_lrt = "0";
@@ -210,7 +211,7 @@ namespace Dbasic {
 							var__main_d = (0-Math.Tan((var__main_gb==""?0d:double.Parse(var__main_gb, cul)))*Math.Tan((var__main_de==""?0d:double.Parse(var__main_de, cul)))-Math.Sin((var__main_a==""?0d:double.Parse(var__main_a, cul)))/Math.Cos((var__main_de==""?0d:double.Parse(var__main_de, cul)))*Math.Cos((var__main_gb==""?0d:double.Parse(var__main_gb, cul)))).ToString( cul);
 							// d is the semi-diurnal arc in hours. Rise is k-d and set is k+d,
 							// before the sidereal-to-solar correction.
-							var__main_d = (Math.Acos((var__main_d==""?0d:double.Parse(var__main_d, cul)))*(var__main_rad==""?0d:double.Parse(var__main_rad, cul))/15).ToString( cul);
+							var__main_d = (Math.Acos(Math.Max(-1, Math.Min(1, (var__main_d==""?0d:double.Parse(var__main_d, cul)))))*(var__main_rad==""?0d:double.Parse(var__main_rad, cul))/15).ToString( cul);
 							var__main_s = __main_hrs((6.697374558+2400.051336*(var__main_t==""?0d:double.Parse(var__main_t, cul))+0.0000258622*(var__main_t==""?0d:double.Parse(var__main_t, cul))*(var__main_t==""?0d:double.Parse(var__main_t, cul))).ToString(cul));
 							// Adding 24 keeps the rise time positive before __main_hrs normalises
 							// it.
@@ -238,18 +239,19 @@ namespace Dbasic {
 				return "";}
 		}
 		/// <summary>
-		/// Returns (2πG/P)^(1/3) times Mp/(Ms+Mp)^(2/3), divided by √(1-e²). Planet mass mj is in
-		/// Jupiter masses and star mass ms in solar masses, both converted to kg. ps times spd
-		/// converts the period into seconds. An eccentricity of 1 or more gives infinity or NaN.
+		/// Returns (2πG/P)^(1/3) times Mp/(Ms+Mp)^(2/3), divided by √(1-e²), in m/s. Planet mass mj
+		/// is in Jupiter masses and star mass ms in solar masses, both converted to kg, and gg, in
+		/// cgs units, times 1E-03 is G in m³/kg/s². ps times spd converts the period into seconds.
+		/// An eccentricity of 1 or more gives infinity or NaN.
 		/// </summary>
 		private string __main_doppler(string var__main_mj,string var__main_ms,string var__main_ps,string var__main_exp) {
 			string var__main_a = "";
 			try {
 				{
 					var__main_ps = ((var__main_ps==""?0d:double.Parse(var__main_ps, cul))*(var__main_spd==""?0d:double.Parse(var__main_spd, cul))).ToString( cul);
-					var__main_mj = ((var__main_mj==""?0d:double.Parse(var__main_mj, cul))*1.8987919344E+26).ToString( cul);
+					var__main_mj = ((var__main_mj==""?0d:double.Parse(var__main_mj, cul))*1.8987919344E+27).ToString( cul);
 					var__main_ms = ((var__main_ms==""?0d:double.Parse(var__main_ms, cul))*1.9891E+30).ToString( cul);
-					var__main_a = (2* (var__main_pi==""?0d:double.Parse(var__main_pi, cul))* (var__main_gg==""?0d:double.Parse(var__main_gg, cul))/ (var__main_ps==""?0d:double.Parse(var__main_ps, cul))*(new DDouble(0.3333333333333333))).ToString(cul);
+					var__main_a = (2* (var__main_pi==""?0d:double.Parse(var__main_pi, cul))* (var__main_gg==""?0d:double.Parse(var__main_gg, cul))*1E-03/ (var__main_ps==""?0d:double.Parse(var__main_ps, cul))*(new DDouble(0.3333333333333333))).ToString(cul);
 					var__main_a = ((var__main_a==""?0d:double.Parse(var__main_a, cul))* (var__main_mj==""?0d:double.Parse(var__main_mj, cul))/(((var__main_ms==""?0d:double.Parse(var__main_ms, cul))+(var__main_mj==""?0d:double.Parse(var__main_mj, cul)))*(new DDouble(0.6666666666666666)))).ToString(cul);
 					return ((var__main_a==""?0d:double.Parse(var__main_a, cul))*1/Math.Sqrt(1-(var__main_exp==""?0d:double.Parse(var__main_exp, cul))*(var__main_exp==""?0d:double.Parse(var__main_exp, cul)))).ToString(cul);
 				}
@@ -340,12 +342,15 @@ namespace Dbasic {
 			string var__main___err__ = "";
 			int try7gosub = 0;
 			try {
-				// Re-entry after a failed download. The flag is cleared first, so a second failure
-				// inside this branch does not loop forever.
+				// Re-entry after a failed download: the response it left open is closed. The flag is
+				// cleared first, so a second failure inside this branch does not loop forever.
 				if (err__main_mnupcount_click > 0) {
 					var__main___err__ = localVars[0];
 					if (err__main_mnupcount_click == 1) {
 						err__main_mnupcount_click = 0;
+						if (__main_response.Value != null) {
+							__main_response.Close();
+						}
 						System.Windows.Forms.Cursor.Current = bool.Parse("false".ToLower(cul)) ? Cursors.WaitCursor : Cursors.Default;
 						__main_readcurrentcount();
 						__main_displaylatestplanet();

@@ -14,7 +14,7 @@ namespace Dbasic {
 				// The form stays disabled for the whole export and is re-enabled at the end.
 				// Application.DoEvents inside the loop lets the UI repaint, but this keeps the
 				// user from starting a second export or changing the selection meanwhile. If an
-				// exception is caught, the method returns without reaching the re-enable line.
+				// exception is caught, the catch closes the file and re-enables the form.
 				__main_frmexo.Enabled = bool.Parse("False".ToLower(cul));
 				string var__main_eq = "";
 				string var__main_hea = "";
@@ -253,6 +253,12 @@ namespace Dbasic {
 				__main_frmexo.Enabled = bool.Parse("True".ToLower(cul));
 				return "";
 			} catch (Exception e) {
+				if (htStreams.Contains("_main_c1")) {
+					((IStream)htStreams["_main_c1"]).Close();
+					htStreams.Remove("_main_c1");
+				}
+				__main_prgbar.Visible = bool.Parse("False".ToLower(cul));
+				__main_frmexo.Enabled = bool.Parse("True".ToLower(cul));
 				ShowError(e, "__main_generategsky");
 				return "";
 			}

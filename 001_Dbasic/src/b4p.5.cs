@@ -223,8 +223,8 @@ namespace Dbasic {
 
         /// <summary>
         /// Rounds to about three significant figures: 0.0123 becomes 0.0123 (5 places) and 5.678
-        /// becomes 5.68. Values of 1000 or more return an empty string. Every negative value takes
-        /// the first branch and is rounded to 9 places.
+        /// becomes 5.68. Values of 100 or more are rounded to whole numbers. Every negative value
+        /// takes the first branch and is rounded to 9 places.
         /// </summary>
         string __main_roundvalue(string var__main_para) {
             string result;
@@ -260,7 +260,7 @@ namespace Dbasic {
                     result = Math.Round((var__main_para == "" ? 0 : double.Parse(var__main_para, cul)), 0).ToString(cul);
                 }
                 else {
-                    result = "";
+                    result = Math.Round((var__main_para == "" ? 0 : double.Parse(var__main_para, cul)), 0).ToString(cul);
                 }
             }
             catch(Exception ex) {

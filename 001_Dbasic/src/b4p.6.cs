@@ -307,15 +307,15 @@ namespace Dbasic
 		}
 
 		/// <summary>
-		/// Returns the arctangent in radians, with sl - ra as the hour term. Math.Atan only yields
-		/// values between -π/2 and π/2, so the quadrant is not resolved.
+		/// Returns the arctangent in radians, with sl - ra as the hour term. Math.Atan2 takes the
+		/// signs of both terms, so the angle lands in its quadrant, between -π and π.
 		/// </summary>
 		private string __main_parallacticangle(string var__main_ra,string var__main_de)
 		{
 			string functionReturnValue = "";
 			try
 			{
-				functionReturnValue =(Math.Atan(Math.Sin(ToNumber(var__main_sl) -  ToNumber(var__main_ra))/ (Math.Tan(ToNumber(var__main_gb))* Math.Cos(ToNumber(var__main_de))- Math.Sin(ToNumber(var__main_de)) * Math.Cos(ToNumber(var__main_sl) - ToNumber(var__main_ra)) ))).ToString(cul);
+				functionReturnValue =(Math.Atan2(Math.Sin(ToNumber(var__main_sl) -  ToNumber(var__main_ra)), (Math.Tan(ToNumber(var__main_gb))* Math.Cos(ToNumber(var__main_de))- Math.Sin(ToNumber(var__main_de)) * Math.Cos(ToNumber(var__main_sl) - ToNumber(var__main_ra)) ))).ToString(cul);
 			}
 			catch (Exception var__main_error)
 			{

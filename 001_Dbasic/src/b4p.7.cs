@@ -11,8 +11,9 @@ string __local__main_response = "";
 int __local_errPointer=0;
 string EnhancedReturnString;
 // On a failure after errPointer is set, the catch stores the state and calls this method again
-// with err set to 1. The re-entry then skips the whole body and returns "", so a failed download
-// ends quietly instead of showing an error.
+// with err set to 1. The re-entry then closes the file and the response the failed download left
+// open, skips the whole body and returns "", so a failed download ends quietly instead of showing
+// an error.
 try{
 bool __local_resume=false;
 if (err__main_getimage>0) {
@@ -20,6 +21,12 @@ __local__main_response=localVars[0];
 if (err__main_getimage==1) {
 err__main_getimage=0;
 __local_resume=true;
+if (htStreams.Contains("_main_c1")) {
+((IStream)htStreams["_main_c1"]).Close();htStreams.Remove("_main_c1");
+}
+if (__main_response.Value!=null) {
+__main_response.Close();
+}
 }}
 if (!__local_resume) {
 // From here on, failures take the resume path rather than ShowError.
@@ -40,7 +47,7 @@ htControls.Remove("__main_reader");
 __main_reader= new BinaryFile.BinaryFile(__main_response.GetStream(), bool.Parse("true".ToLower(cul)));
 htControls.Add("__main_reader",__main_reader);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_reader)){CEnhancedObject.htShemotAzamim.Add(__main_reader,"__main_reader");}
-htStreams.Add("_main_c1",new CStreamRandom(System.IO.Path.Combine(b4pdir, var__main_f),System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite));
+htStreams.Add("_main_c1",new CStreamRandom(System.IO.Path.Combine(b4pdir, var__main_f),System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite));
 htControls.Remove("__main_writer");
 __main_writer= new BinaryFile.BinaryFile((System.IO.Stream)htStreams["_main_c1"],bool.Parse("false".ToLower(cul)));
 htControls.Add("__main_writer",__main_writer);

@@ -517,7 +517,7 @@ namespace Dbasic
 			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = var__main_r_sol_au + " AU";
 			__main_lv2.AddRow((string[])var__main_data);
 			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "Gravitation constant";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = var__main_gg + "m" +
+			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = var__main_gg + "cm" +
 				'³'.ToString(cul) + "/g/s" + '²'.ToString(cul);
 			__main_lv2.AddRow((string[])var__main_data);
 			__main_mnuswitchstar.Enabled = (bool.Parse("true".ToLower(cul)));

@@ -255,6 +255,16 @@ public class ProgramTests
 			Assert.Equal("0", Field<string>(main, "var__main_e"));
 			Assert.False(Field<CEnhancedLabel>(main, "__main_prgbar").Visible);
 			Assert.True(main.mainForm.Enabled);
+
+			// A failed export gives the window back and closes its file, so the next one is saved.
+			Listview list = Field<Listview>(main, "__main_lv1");
+			string ra = list.Cellget("RA", 2);
+			list.Cellset("RA", 2, "");
+			Assert.Contains("An error occurred on sub __main_generategsky.", Answering(DialogResult.Yes, () => Click(main, "__main_mnusavegskyoverlay")).Select(t => t.Split('\r')[0]));
+			Assert.False(Field<CEnhancedLabel>(main, "__main_prgbar").Visible);
+			Assert.True(main.mainForm.Enabled);
+			list.Cellset("RA", 2, ra);
+			Assert.StartsWith("KML file for Google Sky saved for ", Assert.Single(Answering(DialogResult.OK, () => Click(main, "__main_mnusavegskyplacemark"))));
 		});
 	}
 
@@ -273,6 +283,7 @@ public class ProgramTests
 			{
 				WebRequest.DefaultWebProxy = proxy;
 				Pump(() => { try { new TcpClient("127.0.0.1", port).Close(); return true; } catch (SocketException) { return false; } });
+				File.WriteAllBytes(Path.Combine(Dir, "lpcur.jpg"), new byte[10000]);
 				Assert.Empty(Answering(DialogResult.OK, () => Click(main, "__main_mnupcount")));
 				Assert.True(Field<CEnhancedForm>(main, "__main_frmpcount").Visible);
 				Assert.Equal("14,10,4,0,Ups And b,44,0.69 x Jupiter,4.617", File.ReadAllText(Path.Combine(Dir, "lpcur.ini")).TrimEnd());

@@ -144,6 +144,8 @@ Public Class Listview
 
         eventDoubleClick = New Object() {Me, "DoubleClick"}
 
+        eventFocused = New Object() {Me, "Focused"}
+
         ContextMenu1 = New ContextMenu
         LV.ContextMenu = ContextMenu1
 
@@ -323,7 +325,7 @@ Public Class Listview
 
         RaiseEvent DoubleClick(eventDoubleClick, Nothing)
     End Sub
-    Private Sub Lv_Focused(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Focused
+    Private Sub Lv_Focused(ByVal sender As Object, ByVal e As System.EventArgs) Handles LV.GotFocus
         '===============================
         ' Abfangen onFocused
         '===============================
@@ -473,13 +475,13 @@ Public Class Listview
 
 
         Finally
+            LV.EndUpdate()
+            CursorBusy(False)
         End Try
-        LV.EndUpdate()
 
         ' Rows were added directly, without per-row colouring, so the whole list is striped once
         ' at the end.
         Call AllesEinfaerben(Color1, Color2)
-        CursorBusy(False)
     End Sub
 
     ''' <summary>
@@ -825,8 +827,8 @@ Public Class Listview
                 newSelIndex = LV.Items.Count - 1
             End If
 
-            ' Deselect the previously focused item.
-            LV.Items.Item(selecteditem).Selected = False
+            ' Deselect the previously focused item, where it is a row.
+            If selecteditem >= 0 AndAlso selecteditem < LV.Items.Count Then LV.Items.Item(selecteditem).Selected = False
 
             ' Select the current item.
             LV.Items.Item(newSelIndex).Selected = True
@@ -1051,9 +1053,9 @@ Public Class Listview
             End Sub 'New
 
             ''' <summary>
-            ''' Any exception while converting is swallowed, and compResult stays 0. So a cell that
-            ''' cannot be parsed as a date or number compares equal to everything. The result is
-            ''' multiplied by -1 for descending order.
+            ''' A cell that cannot be read as a date or number, an empty one included, sorts before
+            ''' every date or number. Any other exception while converting is swallowed, and
+            ''' compResult stays 0. The result is multiplied by -1 for descending order.
             ''' </summary>
             Private Function Compare(ByVal x As Object, _
                    ByVal y As Object) As Integer _
@@ -1072,16 +1074,16 @@ Public Class Listview
 
                 concol = New ColumnType
                 item1 = CType(x, _SortWrapper)
-                text1 = item1.sortItem.SubItems(item1.sortColumn).Text
+                text1 = If(item1.sortColumn < item1.sortItem.SubItems.Count, item1.sortItem.SubItems(item1.sortColumn).Text, "")
 
                 item2 = CType(y, _SortWrapper)
-                text2 = item2.sortItem.SubItems(item2.sortColumn).Text
+                text2 = If(item2.sortColumn < item2.sortItem.SubItems.Count, item2.sortItem.SubItems(item2.sortColumn).Text, "")
 
 
                 Try
                     Select Case ColType
                         Case concol.cDateTime
-                            compResult = (CDate(text1).CompareTo(CDate(text2))) * _
+                            compResult = (If(IsDate(text1), CDate(text1), Date.MinValue).CompareTo(If(IsDate(text2), CDate(text2), Date.MinValue))) * _
                                IIf(ascending, 1, -1)
 
                         Case concol.NText, _
@@ -1132,8 +1134,8 @@ Public Class Listview
                         ' Every column type other than the date and text types is compared as a
                         ' number.
                         Case Else
-                            tmpDouble1 = CDbl(text1)
-                            tmpDouble2 = CDbl(text2)
+                            tmpDouble1 = If(IsNumeric(text1), CDbl(text1), Double.NegativeInfinity)
+                            tmpDouble2 = If(IsNumeric(text2), CDbl(text2), Double.NegativeInfinity)
 
                             If tmpDouble1 > tmpDouble2 Then
                                 intResult = 1
@@ -1375,18 +1377,17 @@ Public Class Listview
     '   MultiSelect Provides 
     Public Property MultiSelect() As Boolean
         Get
-            Return LV.Capture
+            Return LV.MultiSelect
         End Get
         Set(ByVal Value As Boolean)
             Dim hWnd As IntPtr
             Dim ovrStyle As Int32
-            LV.Capture = Value
+            LV.MultiSelect = Value
             hWnd = LV.Handle
 
             ovrStyle = GetWindowLong(hWnd, GWL_STYLE)
-            ' The single-selection bit is removed whatever Value is; only LV.Capture records the
-            ' argument, and the getter reads it back from there.
-            SetWindowLong(hWnd, GWL_STYLE, ovrStyle And Not LVS_SINGLESEL)
+            ' The single-selection bit is cleared for multi-selection and set for single selection.
+            SetWindowLong(hWnd, GWL_STYLE, If(Value, ovrStyle And Not LVS_SINGLESEL, ovrStyle Or LVS_SINGLESEL))
         End Set
     End Property
 

@@ -90,6 +90,10 @@ Public Class ListviewTests
             Assert.Equal(0, rows.ColCount)
             Assert.Equal(4, rows.RowCount)
             Assert.Equal("Name", rows.ControlRef.Items(0).Text)
+
+            ' A file that is not there leaves the list working and the cursor as it was.
+            Assert.ThrowsAny(Of IOException)(Sub() rows.LoadCSV(file & ".none", ","c, True, True))
+            Assert.Equal(Cursors.Default, Cursor.Current)
         Finally
             IO.File.Delete(file)
         End Try
@@ -108,6 +112,10 @@ Public Class ListviewTests
         Assert.Equal({"c", "b", "a"}, Column(lv, "Name"))
         lv.SortColumn(9, True)
         Assert.Equal({"c", "b", "a"}, Column(lv, "Name"))
+        ' A row with fewer cells sorts as if the missing ones were empty.
+        lv.AddRow("d")
+        lv.SortColumn(3, True)
+        Assert.Equal({"d", "c", "a", "b"}, Column(lv, "Name"))
 
         ' Only sortable columns raise ColumnClick.
         Dim clicked As Object() = Nothing
@@ -154,6 +162,14 @@ Public Class ListviewTests
         lv.SelectRow(9)
         Assert.Equal(2, lv.SelectedRow)
         Assert.Equal(2, lv.SelectedIndicesItem(0))
+        lv.SelectRow(-1)
+        lv.SelectRow(0)
+        Assert.Equal(0, lv.SelectedRow)
+        ' The list starts with single selection.
+        Assert.False(lv.MultiSelect)
+        lv.SelectAllRows()
+        Assert.Equal(1, lv.SelectedIndicesCount)
+        lv.MultiSelect = True
         lv.SelectAllRows()
         Assert.Equal(3, lv.SelectedIndicesCount)
         lv.UnSelectAllRows()
