@@ -325,11 +325,10 @@ namespace Dbasic
 		{
 			try
 			{
-				// The first line flips the flag. The test then negates it again, so the overlay is
-				// cleared when the sun has just been switched off and drawn when it has been
-				// switched on.
+				// The first line flips the flag. The overlay is then cleared when the sun has just
+				// been switched off and drawn when it has been switched on.
 				var__main_sunadded = (var__main_sunadded.ToLower(cul) == "true" == false).ToString(cul).ToLower(cul);
-				if((var__main_sunadded.ToLower(cul) == "true" == false).ToString(cul).ToLower(cul).ToLower(cul) == "true")
+				if(var__main_sunadded.ToLower(cul) != "true")
 				{
 					__main_frmtransitview.line(__main_frmtransitview.foreGraphics, 0, 0, 240, 270, transColor, true, true);
 				}

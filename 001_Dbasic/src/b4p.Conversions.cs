@@ -351,14 +351,14 @@ namespace Dbasic {
 						if (__main_response.Value != null) {
 							__main_response.Close();
 						}
-						System.Windows.Forms.Cursor.Current = bool.Parse("false".ToLower(cul)) ? Cursors.WaitCursor : Cursors.Default;
+						System.Windows.Forms.Cursor.Current = Cursors.Default;
 						__main_readcurrentcount();
 						__main_displaylatestplanet();
 						((int)MessageBox.Show("Device is offline. Last saved data is shown if available."," Keigai",MessageBoxButtons.OK,MessageBoxIcon.Information,MessageBoxDefaultButton.Button1)).ToString(cul);
 						return "";
 					}
 				}
-				System.Windows.Forms.Cursor.Current = bool.Parse("true".ToLower(cul)) ? Cursors.WaitCursor : Cursors.Default;
+				System.Windows.Forms.Cursor.Current = Cursors.WaitCursor;
 				__main_frmpcount.drawImage(__main_frmpcount.graphics, Other.GetBitmapFromString("pcount.jpg") ,0,20,240,185);
 				__main_frmpcount.show();
 				Application.DoEvents();
@@ -397,7 +397,7 @@ namespace Dbasic {
 				// relies on __main_readcurrentcount reading back this file.
 				__main_savecurrentcount();
 				__main_displaylatestplanet();
-				System.Windows.Forms.Cursor.Current = bool.Parse("false".ToLower(cul)) ? Cursors.WaitCursor : Cursors.Default;
+				System.Windows.Forms.Cursor.Current = Cursors.Default;
 				return "";
 			}
 			catch (System.Exception __catchVar8) {

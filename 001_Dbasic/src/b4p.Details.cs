@@ -95,9 +95,9 @@ namespace Dbasic {
                 // Only the planet view is active at this point, so switching to the star view is
                 // enabled and switching to planet is disabled. __main_showstardata sets the
                 // reverse pair.
-                __main_mnuswitchstar.Enabled = bool.Parse("true".ToLower(cul));
-                __main_mnuswitchplanet.Enabled = bool.Parse("false".ToLower(cul));
-                __main_mnuswitchunits.Enabled = bool.Parse("true".ToLower(cul));
+                __main_mnuswitchstar.Enabled = true;
+                __main_mnuswitchplanet.Enabled = false;
+                __main_mnuswitchunits.Enabled = true;
                 result = "";
             }
             catch(Exception ex) {
@@ -148,7 +148,7 @@ namespace Dbasic {
                 var tempColor = Color.FromArgb(-16777216);
                 transColor = tempColor;
                 foreBrush.Color = tempColor;
-                __main_frmview.ForeLayer = bool.Parse("True".ToLower(cul));
+                __main_frmview.ForeLayer = true;
                 // Sets the FOV step to 5 before __main_buttexosemi_click draws, so the view opens
                 // with these limits in place.
                 __main_numexofov.Minimum = 5;
@@ -333,7 +333,7 @@ namespace Dbasic {
         string __main_buttswapimage_click() {
             string result;
             try {
-                ((Control)__main_pantrdata).Visible = bool.Parse((!((((Control)__main_pantrdata).Visible.ToString(cul).ToLower(cul).ToLower(cul)) == ("true"))).ToString(cul).ToLower(cul).ToLower(cul));
+                __main_pantrdata.Visible = !__main_pantrdata.Visible;
                 result = "";
             }
             catch(Exception ex) {
@@ -412,9 +412,9 @@ namespace Dbasic {
                 ((string[])var__main_data)[0] = "Catalog 3";
                 ((string[])var__main_data)[1] = __main_lv1.Cellget("Catalog 3", (int)(var__main_e == "" ? 0 : double.Parse(var__main_e, cul)));
                 __main_lv2.AddRow((string[])var__main_data);
-                __main_mnuswitchstar.Enabled = bool.Parse("False".ToLower(cul));
-                __main_mnuswitchplanet.Enabled = bool.Parse("True".ToLower(cul));
-                __main_mnuswitchunits.Enabled = bool.Parse("True".ToLower(cul));
+                __main_mnuswitchstar.Enabled = false;
+                __main_mnuswitchplanet.Enabled = true;
+                __main_mnuswitchunits.Enabled = true;
                 result = "";
             }
             catch(Exception ex) {

@@ -15,7 +15,7 @@ namespace Dbasic {
 				// Application.DoEvents inside the loop lets the UI repaint, but this keeps the
 				// user from starting a second export or changing the selection meanwhile. If an
 				// exception is caught, the catch closes the file and re-enables the form.
-				__main_frmexo.Enabled = bool.Parse("False".ToLower(cul));
+				__main_frmexo.Enabled = false;
 				string var__main_eq = "";
 				string var__main_hea = "";
 				string var__main_e1 = "";
@@ -71,7 +71,7 @@ namespace Dbasic {
 					var__main_exocounter = var__main_exocount;
 					
 					__main_prgbar.Width = 0;
-					__main_prgbar.Visible = bool.Parse("True".ToLower(cul));
+					__main_prgbar.Visible = true;
 					// The header is written to a fresh file, because append is false. The stream
 					// is then closed and reopened in append mode, so every placemark and the
 					// footer land after the header. The key is removed before the second Add,
@@ -247,18 +247,18 @@ namespace Dbasic {
 					MessageBox.Show("KML file for Google Sky saved for " + var__main_p_n, " Keigai", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1).ToString(cul);
 				}
 				
-				__main_prgbar.Visible = bool.Parse("False".ToLower(cul));
+				__main_prgbar.Visible = false;
 				__main_prgbar.Width = 0;
 				
-				__main_frmexo.Enabled = bool.Parse("True".ToLower(cul));
+				__main_frmexo.Enabled = true;
 				return "";
 			} catch (Exception e) {
 				if (htStreams.Contains("_main_c1")) {
 					((IStream)htStreams["_main_c1"]).Close();
 					htStreams.Remove("_main_c1");
 				}
-				__main_prgbar.Visible = bool.Parse("False".ToLower(cul));
-				__main_frmexo.Enabled = bool.Parse("True".ToLower(cul));
+				__main_prgbar.Visible = false;
+				__main_frmexo.Enabled = true;
 				ShowError(e, "__main_generategsky");
 				return "";
 			}
@@ -375,7 +375,7 @@ namespace Dbasic {
 				
 				
 				// has computed image
-				if (File.Exists(Path.Combine(b4pdir, "lpcur.jpg")).ToString(cul).ToLower(cul)=="true") {
+				if (File.Exists(Path.Combine(b4pdir, "lpcur.jpg"))) {
 					
 					// The image is replaced only when lpcur.jpg exists. Otherwise the previous
 					// bitmap stays in place.
@@ -436,7 +436,7 @@ namespace Dbasic {
 			try {
 				
 				// When the file is missing, var__main_pc keeps its previous contents.
-				if (File.Exists(Path.Combine(b4pdir, "lpcur.ini")).ToString(cul).ToLower(cul)=="true") {
+				if (File.Exists(Path.Combine(b4pdir, "lpcur.ini"))) {
 					{
 						htStreams.Add("_main_c1", new CStreamReader(Path.Combine(b4pdir, "lpcur.ini"), Encoding.UTF8));
 						// Only the first line is read. An empty file yields the single field

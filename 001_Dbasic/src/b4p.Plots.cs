@@ -139,13 +139,13 @@ namespace Dbasic
 				// "0".
 				if (LCompareEqual(var__main_p_e,"0"))
 				{
-					__main_buttexoperi.Enabled = bool.Parse(("false").ToLower(cul));
-					__main_buttexoaphe.Enabled = bool.Parse(("false").ToLower(cul));
+					__main_buttexoperi.Enabled = false;
+					__main_buttexoaphe.Enabled = false;
 				}
 				else
 				{
-					__main_buttexoperi.Enabled = bool.Parse(("true").ToLower(cul));
-					__main_buttexoaphe.Enabled = bool.Parse(("true").ToLower(cul));
+					__main_buttexoperi.Enabled = true;
+					__main_buttexoaphe.Enabled = true;
 				}
 				functionReturnValue = "";
 			}
@@ -184,25 +184,25 @@ namespace Dbasic
 		{
 			try
 			{
-				__main_lv1.AddColumn("Name", 85, 0, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Const", 40, 0, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("RA", 90, 0, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Dec", 90, 0, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Dist [ly]", 50, 1, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Mag", 50, 1, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Spectral", 50, 0, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("B-V", 50, 1, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("M [sun]", 50, 1, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("M [jup]", 50, 1, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Period [d]", 60, 1, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("SMA [AU]", 50, 1, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Ecc", 50, 1, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Planets", 30, 1, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Catalog 1", 0, 0, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Catalog 2", 0, 0, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Catalog 3", 0, 0, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Image", 0, 0, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
-				__main_lv1.AddColumn("Rsun", 0, 0, bool.Parse(("true").ToLower(cul)), __main_coltype.NText);
+				__main_lv1.AddColumn("Name", 85, 0, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Const", 40, 0, true, __main_coltype.NText);
+				__main_lv1.AddColumn("RA", 90, 0, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Dec", 90, 0, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Dist [ly]", 50, 1, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Mag", 50, 1, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Spectral", 50, 0, true, __main_coltype.NText);
+				__main_lv1.AddColumn("B-V", 50, 1, true, __main_coltype.NText);
+				__main_lv1.AddColumn("M [sun]", 50, 1, true, __main_coltype.NText);
+				__main_lv1.AddColumn("M [jup]", 50, 1, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Period [d]", 60, 1, true, __main_coltype.NText);
+				__main_lv1.AddColumn("SMA [AU]", 50, 1, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Ecc", 50, 1, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Planets", 30, 1, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Catalog 1", 0, 0, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Catalog 2", 0, 0, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Catalog 3", 0, 0, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Image", 0, 0, true, __main_coltype.NText);
+				__main_lv1.AddColumn("Rsun", 0, 0, true, __main_coltype.NText);
 				return "";
 			}
 			catch (Exception var__main_error)
@@ -235,7 +235,7 @@ namespace Dbasic
 				__main_frmexomass.line(__main_frmexomass.graphics,0,0,240,270,Color.FromArgb(-16777216), true, true);
 				__main_frmexomass.drawImage(__main_frmexomass.graphics,Other.GetBitmapFromString( b4pdir + "\\keck.jpg"), 0, 20, 240, 164);
 				__main_labgraph.Text = var__main_top;
-				System.Windows.Forms.Cursor.Current = (Cursor) (bool.Parse(("true").ToLower(cul)) ? Cursors.WaitCursor : Cursors.Default);
+				System.Windows.Forms.Cursor.Current = Cursors.WaitCursor;
 				// Fifteen slots so that indexes 1 to 14 are valid; slot 0 is never used.
 				var__main_dis = new string[15];
 				// The loop is inclusive of exocount, so there are exocount + 1 rows. Each "-" cell
@@ -274,7 +274,7 @@ namespace Dbasic
 						localvar__main_dis[localvar__main_index] = (ToNumber(var__main_dy ?? "") +  1).ToString(cul);
 					}
 				}
-				System.Windows.Forms.Cursor.Current = (Cursor) (bool.Parse(("false").ToLower(cul)) ? Cursors.WaitCursor : Cursors.Default);
+				System.Windows.Forms.Cursor.Current = Cursors.Default;
 				//Axes Line (Horizontal)
 				__main_frmexomass.line(__main_frmexomass.graphics,10, 220, 235, 220, Color.FromArgb(-1), false, false);
 				var__main_vx = "15";

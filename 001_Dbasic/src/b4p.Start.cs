@@ -44,12 +44,12 @@ __main_response.Value=__main_request.GetResponse();
 htControls.Remove("__main_reader");
 // The response stream is read in 4096-byte chunks. ReadBytes returns how many bytes it filled, and
 // the loop stops when it returns 0.
-__main_reader= new BinaryFile.BinaryFile(__main_response.GetStream(), bool.Parse("true".ToLower(cul)));
+__main_reader= new BinaryFile.BinaryFile(__main_response.GetStream(), true);
 htControls.Add("__main_reader",__main_reader);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_reader)){CEnhancedObject.htShemotAzamim.Add(__main_reader,"__main_reader");}
 htStreams.Add("_main_c1",new CStreamRandom(System.IO.Path.Combine(b4pdir, var__main_f),System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite));
 htControls.Remove("__main_writer");
-__main_writer= new BinaryFile.BinaryFile((System.IO.Stream)htStreams["_main_c1"],bool.Parse("false".ToLower(cul)));
+__main_writer= new BinaryFile.BinaryFile((System.IO.Stream)htStreams["_main_c1"],false);
 htControls.Add("__main_writer",__main_writer);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_writer)){CEnhancedObject.htShemotAzamim.Add(__main_writer,"__main_writer");}
 // The buffer size must match the count passed to ReadBytes, or a read could run past the array.
@@ -199,7 +199,7 @@ string __local__main_exitprogram="";
 try{
 __local__main_exitprogram=((int)System.Windows.Forms.MessageBox.Show("Sure to close Keigai?", " Confirmation", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question, System.Windows.Forms.MessageBoxDefaultButton.Button1)).ToString(cul);
 if (LCompareEqual(__local__main_exitprogram, "7")) {
-__main_frmexo.cancelClose=((bool)(bool.Parse("true".ToLower(cul))));
+__main_frmexo.cancelClose=true;
 return "";
 }
 // Settings and path are saved only after the user confirms.
@@ -304,7 +304,7 @@ __main_input= new ControlsExDevice.InputBox();
 htControls.Add("__main_input",__main_input);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_input)){CEnhancedObject.htShemotAzamim.Add(__main_input,"__main_input");}
 __main_registration();
-System.Windows.Forms.Cursor.Current=bool.Parse("true".ToLower(cul)) ? System.Windows.Forms.Cursors.WaitCursor : System.Windows.Forms.Cursors.Default;
+System.Windows.Forms.Cursor.Current=System.Windows.Forms.Cursors.WaitCursor;
 htControls.Remove("__main_hard");
 __main_hard= new System.Hardware();
 htControls.Add("__main_hard",__main_hard);
@@ -318,7 +318,7 @@ htControls.Remove("__main_lv1");
 __main_lv1= new talleVex.talleVex.Listview(CEnhancedObject.GetControlStringOrRef("main", "frmExoList"), ((int)(double.Parse("-4", cul))), ((int)(double.Parse("20", cul))), ((int)(double.Parse("245", cul))), ((int)(double.Parse("250", cul))));
 htControls.Add("__main_lv1",__main_lv1);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_lv1)){CEnhancedObject.htShemotAzamim.Add(__main_lv1,"__main_lv1");}
-__main_lv1.FullRowSelect=((bool)(bool.Parse("true".ToLower(cul))));
+__main_lv1.FullRowSelect=true;
 __main_lv1.SetRowColor(System.Drawing.Color.FromArgb((int)(double.Parse("-16777216", cul))), System.Drawing.Color.FromArgb((int)(double.Parse(System.Drawing.Color.FromArgb((int)(double.Parse("80", cul)), (int)(double.Parse("80", cul)), (int)(double.Parse("80", cul))).ToArgb().ToString(cul), cul))));
 __main_lv1.FontColor=((System.Drawing.Color)(System.Drawing.Color.FromArgb((int)(double.Parse("-1", cul)))));
 __main_setlistcolumns();
@@ -326,11 +326,11 @@ htControls.Remove("__main_lv2");
 __main_lv2= new talleVex.talleVex.Listview(CEnhancedObject.GetControlStringOrRef("main", "frmDetails"), ((int)(double.Parse("-4", cul))), ((int)(double.Parse("20", cul))), ((int)(double.Parse("245", cul))), ((int)(double.Parse("250", cul))));
 htControls.Add("__main_lv2",__main_lv2);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_lv2)){CEnhancedObject.htShemotAzamim.Add(__main_lv2,"__main_lv2");}
-__main_lv2.FullRowSelect=((bool)(bool.Parse("true".ToLower(cul))));
+__main_lv2.FullRowSelect=true;
 __main_lv2.SetRowColor(System.Drawing.Color.FromArgb((int)(double.Parse("-16777216", cul))), System.Drawing.Color.FromArgb((int)(double.Parse(System.Drawing.Color.FromArgb((int)(double.Parse("80", cul)), (int)(double.Parse("80", cul)), (int)(double.Parse("80", cul))).ToArgb().ToString(cul), cul))));
 __main_lv2.FontColor=((System.Drawing.Color)(System.Drawing.Color.FromArgb((int)(double.Parse("-1", cul)))));
-__main_lv2.AddColumn("Parameter", ((int)(double.Parse("120", cul))), ((int)(double.Parse("0", cul))), bool.Parse("false".ToLower(cul)), __main_coltype.NText);
-__main_lv2.AddColumn("Value", ((int)(double.Parse("120", cul))), ((int)(double.Parse("0", cul))), bool.Parse("false".ToLower(cul)), __main_coltype.NText);
+__main_lv2.AddColumn("Parameter", ((int)(double.Parse("120", cul))), ((int)(double.Parse("0", cul))), false, __main_coltype.NText);
+__main_lv2.AddColumn("Value", ((int)(double.Parse("120", cul))), ((int)(double.Parse("0", cul))), false, __main_coltype.NText);
 (((string[])var__main_objfile))[((int)(double.Parse("0", cul)))]="/exodata/keigai.csv";
 (((string[])var__main_objfile))[((int)(double.Parse("1", cul)))]="/exodata/transit.csv";
 __main_loadexodatabase();
@@ -338,7 +338,7 @@ __main_loadexodatabase();
 __main_cmbgmew.SelectedIndex=((int)(double.Parse("0", cul)));
 __main_cmbgmns.SelectedIndex=((int)(double.Parse("0", cul)));
 __main_frmexo.show();
-if (System.IO.File.Exists(System.IO.Path.Combine(b4pdir, "keigai.ini")).ToString(cul).ToLower(cul)=="true") {
+if (System.IO.File.Exists(System.IO.Path.Combine(b4pdir, "keigai.ini"))) {
 // If keigai.ini has fewer than 10 comma fields, an index throws here. The resume path then skips
 // the rest of the loading, and startup continues at computelocation with whatever fields were
 // already set.
@@ -390,8 +390,8 @@ __main_ni.Click += new System.EventHandler(CEnhancedObject.MetapelEruim);
 __main_ni.Add();
 }
 else {
-__main_mnubacklight.Enabled=bool.Parse("false".ToLower(cul));
-__main_mnuminimize.Enabled=bool.Parse("false".ToLower(cul));
+__main_mnubacklight.Enabled=false;
+__main_mnuminimize.Enabled=false;
 htControls.Remove("__main_flb");
 __main_flb= new FormLib.FormLib((System.Windows.Forms.Form)(object)CEnhancedObject.GetControlStringOrRef("main", "frmExo"), this);
 htControls.Add("__main_flb",__main_flb);
@@ -406,8 +406,8 @@ __main_mnusavegskyplacemark.Text="Save [" + var__main_p_n + "] for GSky";
 __main_drawimage();
 var__main_sunadded="false";
 // Restores the default cursor after the wait cursor set near the top.
-System.Windows.Forms.Cursor.Current=bool.Parse("false".ToLower(cul)) ? System.Windows.Forms.Cursors.WaitCursor : System.Windows.Forms.Cursors.Default;
-if (System.IO.File.Exists(System.IO.Path.Combine(b4pdir, "keigai.ini")).ToString(cul).ToLower(cul)=="false") {
+System.Windows.Forms.Cursor.Current=System.Windows.Forms.Cursors.Default;
+if (!System.IO.File.Exists(System.IO.Path.Combine(b4pdir, "keigai.ini"))) {
 __main_frmlocation.show();
 }
 EnhancedReturnString = "";

@@ -54,7 +54,7 @@ public partial class b4p
             // Black is set as the transparent colour, so the cleared background of the fore layer
             // lets the form beneath show through.
             foreBrush.Color = transColor = System.Drawing.Color.FromArgb(-16777216);
-            __main_frmtransitview.ForeLayer = bool.Parse("true".ToLower(cul));
+            __main_frmtransitview.ForeLayer = true;
             __main_frmtransitview.show();
             result = "";
         }

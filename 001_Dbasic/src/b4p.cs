@@ -520,9 +520,9 @@ namespace Dbasic
 			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = var__main_gg + "cm" +
 				'³'.ToString(cul) + "/g/s" + '²'.ToString(cul);
 			__main_lv2.AddRow((string[])var__main_data);
-			__main_mnuswitchstar.Enabled = (bool.Parse("true".ToLower(cul)));
-			__main_mnuswitchplanet.Enabled = (bool.Parse("true".ToLower(cul)));
-			__main_mnuswitchunits.Enabled = (bool.Parse("false".ToLower(cul)));
+			__main_mnuswitchstar.Enabled = true;
+			__main_mnuswitchplanet.Enabled = true;
+			__main_mnuswitchunits.Enabled = false;
 			return "";
 			 } 
 			catch (System.Exception e) 
