@@ -24,13 +24,13 @@ namespace Dbasic
 				// The angle in degrees is scaled by var__main_rad and divided by 15, since 15
 				// degrees of sky make one hour.
 				var__main_rt = (((var__main_x == "") ? 0 : double.Parse(var__main_x, cul)) * ((var__main_rad == "") ? 0 : double.Parse(var__main_rad, cul)) / 15).ToString(cul);
-				var__main_h = Math.Floor((double)((var__main_rt == "") ? 0 : double.Parse(var__main_rt, cul))).ToString(cul);
+				var__main_h = Math.Floor(((var__main_rt == "") ? 0 : double.Parse(var__main_rt, cul))).ToString(cul);
 				// Multiplying by 59.9999 rather than 60 keeps the product just under 60, so the
 				// later truncation never shows 60m. It also drops exact halves: rt = 5.5 gives m =
 				// 29.99995, which shows as 29m.
 				var__main_m = ((((var__main_rt == "") ? 0 : double.Parse(var__main_rt, cul)) - ((var__main_h == "") ? 0 : double.Parse(var__main_h, cul))) * 59.9999).ToString(cul);
 				// Only the fractional minutes feed the seconds, with the same 59.9999 factor.
-				var__main_ss = (((((var__main_m == "") ? 0 : double.Parse(var__main_m, cul)) - Math.Floor((double)((var__main_m == "") ? 0 : double.Parse(var__main_m, cul)))) * 59.9999)).ToString(cul);
+				var__main_ss = (((((var__main_m == "") ? 0 : double.Parse(var__main_m, cul)) - Math.Floor(((var__main_m == "") ? 0 : double.Parse(var__main_m, cul)))) * 59.9999)).ToString(cul);
 				// "d2" starts with 'd', so the integer branch is always taken. Minutes and seconds
 				// are truncated, not rounded, and padded to two digits, e.g. 7.9 shows as 07.
 				var__main_s_hhmm = (("D2".ToLower(cul)[0] == 'd')?((int)((var__main_m == "") ? 0 : double.Parse(var__main_m, cul))).ToString("D2".ToLower(cul), cul):((var__main_m == "") ? 0 : double.Parse(var__main_m, cul)).ToString("D2".ToLower(cul), cul)) + "m" + (("D2".ToLower(cul)[0] == 'd')?((int)((var__main_ss == "") ? 0 : double.Parse(var__main_ss, cul))).ToString("D2".ToLower(cul), cul):((var__main_ss == "") ? 0 : double.Parse(var__main_ss, cul)).ToString("D2".ToLower(cul), cul)) + "s";
@@ -207,11 +207,11 @@ namespace Dbasic
 				// 5937 becomes 5930; 12345 becomes 12300.
 				if(((var__main_s_tf == "")?0:double.Parse(var__main_s_tf, cul)) < 10000)
 				{
-					var__main_s_tf = (Math.Floor((double)((((var__main_s_tf == "")?0:double.Parse(var__main_s_tf, cul)) / 10)))*10).ToString(cul);
+					var__main_s_tf = (Math.Floor(((((var__main_s_tf == "")?0:double.Parse(var__main_s_tf, cul)) / 10)))*10).ToString(cul);
 				}
 				else
 				{
-					var__main_s_tf = (Math.Floor((double)((((var__main_s_tf == "")?0:double.Parse(var__main_s_tf, cul)) / 100)))*100).ToString(cul);
+					var__main_s_tf = (Math.Floor(((((var__main_s_tf == "")?0:double.Parse(var__main_s_tf, cul)) / 100)))*100).ToString(cul);
 				}
 				// Each zone distance scales the star radius, in AU, by the star temperature over a
 				// threshold temperature. The 373 threshold gives the inner edge, 300 the middle
@@ -231,13 +231,11 @@ namespace Dbasic
 		{
 			try
 			{
-				string var_trfile = "";
 				string var_row = "";
 				__main_lv1.RemoveAllRows();
 				// Entry 0 of var__main_objfile is the planet catalogue file; entry 1 is the
 				// transit table file.
-				string var_lvfile = ((string[])(var__main_objfile))[0];
-				__main_lv1.LoadCSV(b4pdir + (var_lvfile == null ? "" : var_lvfile), (",")[0], true, false);
+				__main_lv1.LoadCSV(b4pdir + ((string[])var__main_objfile)[0], ',', true, false);
 				
 				// Static data
 				var__main_exocount = (__main_lv1.RowCount - 1).ToString(cul);
@@ -246,8 +244,7 @@ namespace Dbasic
 				__main_tbltr.dataTable.Clear();
 				// AcceptChanges after Clear commits the removals before the new rows are loaded.
 				__main_tbltr.dataTable.AcceptChanges();
-				var_trfile = ((string[])(var__main_objfile))[1];
-				__main_tbltr.LoadCSV(b4pdir + (var_trfile == null ? "" : var_trfile), (",")[0], false, true);
+				__main_tbltr.LoadCSV(b4pdir + ((string[])var__main_objfile)[1], ',', false, true);
 				__main_cmbtransit.Items.Clear();
 				var_row = "0";
 				// Loop for combo
@@ -256,9 +253,8 @@ namespace Dbasic
 				while (var_i <= var_last)
 				{
 					__main_cmbtransit.Items.Add((string)__main_tbltr.GetCell(__main_tbltr.TableStyles[0].GridColumnStyles[4].MappingName, (int)((var_row == "") ? 0 : double.Parse(var_row, cul)), true));
-					double var_next = var_i + 1;
-					var_i = var_next;
-					var_row = var_next.ToString(cul);
+					var_i += 1;
+					var_row = var_i.ToString(cul);
 				}
 				// When the transit table is empty there is no index 0, and this throws into the
 				// handler below.
@@ -356,7 +352,7 @@ namespace Dbasic
 				var__main_p_p = __main_lv1.Cellget("Period [d]", (int)((var__main_e == "")?0:double.Parse(var__main_e, cul)));
 				var__main_s_d = __main_lv1.Cellget("Dist [ly]", (int)((var__main_e == "")?0:double.Parse(var__main_e, cul)));
 				// This drops the last character of the planet name.
-				var__main_s_n = Other.SubString(var__main_p_n, 0, (int)(((var__main_p_n).Length - 1)));
+				var__main_s_n = Other.SubString(var__main_p_n, 0, var__main_p_n.Length - 1);
 				var__main_s_m = __main_lv1.Cellget("M [sun]", (int)((var__main_e == "")?0:double.Parse(var__main_e, cul)));
 				var__main_s_h = __main_lv1.Cellget("Mag", (int)((var__main_e == "")?0:double.Parse(var__main_e, cul)));
 				var__main_s_b = __main_lv1.Cellget("B-V", (int)((var__main_e == "")?0:double.Parse(var__main_e, cul)));
@@ -431,11 +427,8 @@ namespace Dbasic
 					var__main_s_et = __main_jddatetime(var__main_s_timef, "1") + " LT    "; // List of transits, adding local time
 					var__main_s_et = var__main_s_et + __main_addaltitude((((var__main_s_timef == "") ? 0 : double.Parse(var__main_s_timef, cul)) - 1721425.5).ToString(cul));
 					__main_lstb.Items.Add(var__main_s_et);
-					{
-						double var_next = var_ki + var_step;
-						var_ki = var_next;
-						var__main_s_ki = var_next.ToString(cul);
-					}
+					var_ki += var_step;
+					var__main_s_ki = var_ki.ToString(cul);
 				}
 				return "";
 			}

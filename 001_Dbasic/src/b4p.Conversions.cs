@@ -279,7 +279,7 @@ namespace Dbasic {
 					var__main_p_in = ((string)(__main_tbltr.GetCell(__main_tbltr.TableStyles[0].GridColumnStyles[10].MappingName,(int)(var__main_index==""?0d:double.Parse(var__main_index, cul)), true)));
 					__main_getnewdbindex();
 					__main_frmexotransit.drawImage(__main_frmexotransit.graphics, Other.GetBitmapFromString("images\\"+ var__main_s_img) ,0,-25,240,145);
-					((Control)__main_labnext).Text = ("Next Transit - Duration "+__main_min2time(var__main_p_td)+"\r\nT0 (HJD) "+var__main_hjd0);
+					__main_labnext.Text = ("Next Transit - Duration "+__main_min2time(var__main_p_td)+"\r\nT0 (HJD) "+var__main_hjd0);
 					// Repaints the label before the ephemeris lists are computed, which may take a
 					// while.
 					Application.DoEvents();
@@ -354,7 +354,7 @@ namespace Dbasic {
 						System.Windows.Forms.Cursor.Current = Cursors.Default;
 						__main_readcurrentcount();
 						__main_displaylatestplanet();
-						((int)MessageBox.Show("Device is offline. Last saved data is shown if available."," Keigai",MessageBoxButtons.OK,MessageBoxIcon.Information,MessageBoxDefaultButton.Button1)).ToString(cul);
+						MessageBox.Show("Device is offline. Last saved data is shown if available."," Keigai",MessageBoxButtons.OK,MessageBoxIcon.Information,MessageBoxDefaultButton.Button1);
 						return "";
 					}
 				}
@@ -382,14 +382,14 @@ namespace Dbasic {
 				__main_response.Value = __main_request.GetResponse();
 				var__main___err__ = __main_response.GetString();
 				__main_response.Close();
-				((string[])var__main_pc)[0] = __main_parsexml(var__main___err__,"<planetcount>");
-				((string[])var__main_pc)[1] = __main_parsexml(var__main___err__,"<starcount>");
-				((string[])var__main_pc)[2] = __main_parsexml(var__main___err__,"<mpscount>");
-				((string[])var__main_pc)[3] = __main_parsexml(var__main___err__,"<earthcount>");
-				((string[])var__main_pc)[4] = __main_parsexml(var__main___err__,"<lpname>");
-				((string[])var__main_pc)[5] = __main_parsexml(var__main___err__,"<lpdistance>");
-				((string[])var__main_pc)[6] = __main_parsexml(var__main___err__,"<lpsize>")+" x "+__main_parsexml(var__main___err__,"<lpsizecomp>");
-				((string[])var__main_pc)[7] = __main_parsexml(var__main___err__,"<lporbit>");
+				var__main_pc[0] = __main_parsexml(var__main___err__,"<planetcount>");
+				var__main_pc[1] = __main_parsexml(var__main___err__,"<starcount>");
+				var__main_pc[2] = __main_parsexml(var__main___err__,"<mpscount>");
+				var__main_pc[3] = __main_parsexml(var__main___err__,"<earthcount>");
+				var__main_pc[4] = __main_parsexml(var__main___err__,"<lpname>");
+				var__main_pc[5] = __main_parsexml(var__main___err__,"<lpdistance>");
+				var__main_pc[6] = __main_parsexml(var__main___err__,"<lpsize>")+" x "+__main_parsexml(var__main___err__,"<lpsizecomp>");
+				var__main_pc[7] = __main_parsexml(var__main___err__,"<lporbit>");
 				// The thumbnail file name comes from the same XML, so its tag must be parsed from
 				// the same response string.
 				__main_getimage("http://planetquest.jpl.nasa.gov/atlas/images/"+__main_parsexml(var__main___err__,"<lpimagethm>"),"lpcur.jpg");

@@ -115,12 +115,12 @@ namespace Dbasic {
         string __main_gettimezone() {
             string result;
             try {
-                timeFormat = "zzz".Replace("M", "m").Replace("S", "s").Replace("T", "t");
+                timeFormat = "zzz";
                 // Rebuilding a DateTime from raw ticks gives it an unspecified Kind, and "zzz"
                 // then formats the machine's local offset. The ticks pass through double, which
                 // can round them, but the offset part of the output does not depend on that.
                 var__main_zt = new DateTime((long)(((double)DateTime.Now.Ticks))).ToString(timeFormat, cul).Replace(":", ".");
-                timeFormat = "HH:mm:ss".Replace("M", "m").Replace("S", "s").Replace("T", "t");
+                timeFormat = "HH:mm:ss";
                 result = var__main_zt;
             }
             catch(Exception ex) {
@@ -145,9 +145,7 @@ namespace Dbasic {
             try {
                 // -16777216 is opaque black (0xFF000000), used both as the transparent key and as
                 // the foreground brush colour.
-                var tempColor = Color.FromArgb(-16777216);
-                transColor = tempColor;
-                foreBrush.Color = tempColor;
+                foreBrush.Color = transColor = Color.FromArgb(-16777216);
                 __main_frmview.ForeLayer = true;
                 // Sets the FOV step to 5 before __main_buttexosemi_click draws, so the view opens
                 // with these limits in place.
@@ -431,7 +429,7 @@ namespace Dbasic {
         string __main_pai(string var__main_x) {
             string result;
             try {
-                result = ((var__main_x == "" ? 0 : double.Parse(var__main_x, cul)) - Math.Floor((double)((var__main_x == "" ? 0 : double.Parse(var__main_x, cul)) / (var__main_pi2 == "" ? 0 : double.Parse(var__main_pi2, cul)))) * (var__main_pi2 == "" ? 0 : double.Parse(var__main_pi2, cul))).ToString(cul);
+                result = ((var__main_x == "" ? 0 : double.Parse(var__main_x, cul)) - Math.Floor(((var__main_x == "" ? 0 : double.Parse(var__main_x, cul)) / (var__main_pi2 == "" ? 0 : double.Parse(var__main_pi2, cul)))) * (var__main_pi2 == "" ? 0 : double.Parse(var__main_pi2, cul))).ToString(cul);
             }
             catch(Exception ex) {
                 ShowError(ex, "__main_pai");

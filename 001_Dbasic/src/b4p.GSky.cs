@@ -242,9 +242,9 @@ namespace Dbasic {
 				if (LCompareEqual(var__main_all, "1")) {
 					var__main_e = var__main_e1;
 					__main_getdata();
-					MessageBox.Show("KML file for Google Sky saved for all planets", " Keigai", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1).ToString(cul);
+					MessageBox.Show("KML file for Google Sky saved for all planets", " Keigai", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1);
 				} else {
-					MessageBox.Show("KML file for Google Sky saved for " + var__main_p_n, " Keigai", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1).ToString(cul);
+					MessageBox.Show("KML file for Google Sky saved for " + var__main_p_n, " Keigai", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1);
 				}
 				
 				__main_prgbar.Visible = false;
@@ -319,23 +319,23 @@ namespace Dbasic {
 				// Degrees divided by 15 gives hours, so 90 degrees gives 6.
 				var__main_tr = ((var__main_x=="" ? 0 : double.Parse(var__main_x, cul))/15).ToString(cul);
 				
-				var__main_hours = (Math.Floor((double)(var__main_tr=="" ? 0 : double.Parse(var__main_tr, cul)))).ToString(cul);
+				var__main_hours = (Math.Floor((var__main_tr=="" ? 0 : double.Parse(var__main_tr, cul)))).ToString(cul);
 				
 				// The fractional hour is scaled just below 60, and the same is done for seconds at
 				// the next step. After flooring, neither part reaches 60.
 				var__main_minutes = (((var__main_tr=="" ? 0 : double.Parse(var__main_tr, cul))-(var__main_hours=="" ? 0 : double.Parse(var__main_hours, cul)))*59.9999).ToString(cul);
 				
-				var__main_seconds = (((var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul))-Math.Floor((double)(var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul))))*59.9999).ToString(cul);
+				var__main_seconds = (((var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul))-Math.Floor((var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul))))*59.9999).ToString(cul);
 				
 					// "d2" starts with 'd', so the integer branch is always the one taken. Each
 					// part is zero-padded to two digits, as in 06h05m09s.
 					return ("D2".ToLower(cul)[0] != 'd' ? 
 						(var__main_hours=="" ? 0 : double.Parse(var__main_hours, cul)).ToString("D2".ToLower(cul), cul) :
 					((int)(var__main_hours=="" ? 0 : double.Parse(var__main_hours, cul))).ToString("D2".ToLower(cul), cul)) + "h" + (("D2".ToLower(cul)[0] != 'd' ? 
-						Math.Floor((double)(var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul))).ToString("D2".ToLower(cul), cul) :
-					((int)Math.Floor((double)(var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul)))).ToString("D2".ToLower(cul), cul))) + "m" + (("D2".ToLower(cul)[0] != 'd' ? 
-						Math.Floor((double)(var__main_seconds=="" ? 0 : double.Parse(var__main_seconds, cul))).ToString("D2".ToLower(cul), cul) :
-					((int)Math.Floor((double)(var__main_seconds=="" ? 0 : double.Parse(var__main_seconds, cul)))).ToString("D2".ToLower(cul), cul))) + "s";
+						Math.Floor((var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul))).ToString("D2".ToLower(cul), cul) :
+					((int)Math.Floor((var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul)))).ToString("D2".ToLower(cul), cul))) + "m" + (("D2".ToLower(cul)[0] != 'd' ? 
+						Math.Floor((var__main_seconds=="" ? 0 : double.Parse(var__main_seconds, cul))).ToString("D2".ToLower(cul), cul) :
+					((int)Math.Floor((var__main_seconds=="" ? 0 : double.Parse(var__main_seconds, cul)))).ToString("D2".ToLower(cul), cul))) + "s";
 				
 				
 			} catch (Exception e) {
@@ -405,7 +405,7 @@ namespace Dbasic {
 			try {
 				// Subtracts whole turns, so the result falls in 0 to less than 360. For example,
 				// -30 becomes 330 and 725 becomes 5.
-				return ((var__main_x=="" ? 0 : double.Parse(var__main_x, cul))-Math.Floor((double)((var__main_x=="" ? 0 : double.Parse(var__main_x, cul))/360))*360).ToString(cul);
+				return ((var__main_x=="" ? 0 : double.Parse(var__main_x, cul))-Math.Floor(((var__main_x=="" ? 0 : double.Parse(var__main_x, cul))/360))*360).ToString(cul);
 				
 			} catch (Exception e) {
 				ShowError(e, "__main_ang");
@@ -417,7 +417,7 @@ namespace Dbasic {
 		private string __main_getnewdbindex() {
 			try {
 				// load id
-				var__main_e = (string)__main_tbltr.GetCell(__main_tbltr.TableStyles[0].GridColumnStyles[0].MappingName, (int)(double)__main_cmbtransit.SelectedIndex, true);
+				var__main_e = (string)__main_tbltr.GetCell(__main_tbltr.TableStyles[0].GridColumnStyles[0].MappingName, __main_cmbtransit.SelectedIndex, true);
 				
 				// load data
 				__main_getdata();
@@ -466,8 +466,8 @@ namespace Dbasic {
 				// refresh view
 				
 				__main_labauwide.Text = ("N3".ToLower(cul)[0] != 'd' ? 
-					((double)(double)__main_numexofov.Value * (var__main_rv_s=="" ? 0 : double.Parse(var__main_rv_s, cul)) / (var__main_rad=="" ? 0 : double.Parse(var__main_rad, cul))).ToString("N3".ToLower(cul), cul) :
-					((int)((double)(double)__main_numexofov.Value * (var__main_rv_s=="" ? 0 : double.Parse(var__main_rv_s, cul)) / (var__main_rad=="" ? 0 : double.Parse(var__main_rad, cul)))).ToString("N3".ToLower(cul), cul))
+					((double)__main_numexofov.Value * (var__main_rv_s=="" ? 0 : double.Parse(var__main_rv_s, cul)) / (var__main_rad=="" ? 0 : double.Parse(var__main_rad, cul))).ToString("N3".ToLower(cul), cul) :
+					((int)((double)__main_numexofov.Value * (var__main_rv_s=="" ? 0 : double.Parse(var__main_rv_s, cul)) / (var__main_rad=="" ? 0 : double.Parse(var__main_rad, cul)))).ToString("N3".ToLower(cul), cul))
 					 + "AU";
 				
 				return "";

@@ -258,20 +258,14 @@ namespace Dbasic
 					var__main_yy = (ToNumber(var__main_yy) + ToNumber(var__main_d)).ToString(cul);
 					if (ToNumber(var__main_d) >=  13)
 					{
-						string[] localvar__main_dis = (string[]) var__main_dis;
-						int localvar__main_index3 = ((14));
-						string localvar__main_source3 = ((string[]) var__main_dis)[(14)];
-						var__main_dy = localvar__main_source3;
-						localvar__main_dis[localvar__main_index3] = (ToNumber(var__main_dy ?? "") +  1).ToString(cul);
+						var__main_dy = ((string[]) var__main_dis)[14];
+						((string[]) var__main_dis)[14] = (ToNumber(var__main_dy ?? "") +  1).ToString(cul);
 					}
 					else
 					{
-						string[] localvar__main_dis = (string[]) var__main_dis;
-						int localvar__main_index = ((int) (ToNumber(var__main_ja)));
-						string localvar__main_source = ((string[]) var__main_dis)[(int) (ToNumber(var__main_ja))];
 						//index vector
-						var__main_dy = localvar__main_source;
-						localvar__main_dis[localvar__main_index] = (ToNumber(var__main_dy ?? "") +  1).ToString(cul);
+						var__main_dy = ((string[]) var__main_dis)[(int) (ToNumber(var__main_ja))];
+						((string[]) var__main_dis)[(int) (ToNumber(var__main_ja))] = (ToNumber(var__main_dy ?? "") +  1).ToString(cul);
 					}
 				}
 				System.Windows.Forms.Cursor.Current = Cursors.Default;

@@ -39,7 +39,7 @@ htControls.Remove("__main_request");
 __main_request= new HTTP.WebRequest(var__main_u);
 htControls.Add("__main_request",__main_request);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_request)){CEnhancedObject.htShemotAzamim.Add(__main_request,"__main_request");}
-__main_request.TimeOut=((int)(double.Parse("240000", cul)));
+__main_request.TimeOut=240000;
 __main_response.Value=__main_request.GetResponse();
 htControls.Remove("__main_reader");
 // The response stream is read in 4096-byte chunks. ReadBytes returns how many bytes it filled, and
@@ -54,12 +54,12 @@ htControls.Add("__main_writer",__main_writer);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_writer)){CEnhancedObject.htShemotAzamim.Add(__main_writer,"__main_writer");}
 // The buffer size must match the count passed to ReadBytes, or a read could run past the array.
 var__main_buffer=new byte[4096];
-__local__main_response=__main_reader.ReadBytes((byte[])var__main_buffer, (int)(double.Parse("4096", cul))).ToString(cul);
+__local__main_response=__main_reader.ReadBytes((byte[])var__main_buffer, 4096).ToString(cul);
 while (ToNumber(__local__main_response)>0d) {
 // Only the count actually read is written, so a short last chunk (say 1000 bytes) leaves no stale
 // buffer bytes in the file.
 __main_writer.WriteBytes((byte[])var__main_buffer, 0, (int)ToNumber(__local__main_response));
-__local__main_response=__main_reader.ReadBytes((byte[])var__main_buffer, (int)(double.Parse("4096", cul))).ToString(cul);
+__local__main_response=__main_reader.ReadBytes((byte[])var__main_buffer, 4096).ToString(cul);
 }
 // The stream must be closed and its key removed, because the next htStreams.Add with "_main_c1"
 // would throw on a duplicate key.
@@ -75,9 +75,8 @@ catch (System.Exception e349){
 if (__local_errPointer>0){
 lastError=e349;
 err__main_getimage=__local_errPointer;
-b4p self = this;
-self.localVars=new string[]{__local__main_response};
-EnhancedReturnString=(string)__main_getimage(var__main_u,var__main_f);
+localVars=new string[]{__local__main_response};
+EnhancedReturnString=__main_getimage(var__main_u,var__main_f);
 }
 else {
 ShowError(e349, "__main_getimage");
@@ -88,7 +87,7 @@ return EnhancedReturnString;
 }
 string __main_buttexoperi_click(){
 try{
-__main_labwhich.Left=((int)(double.Parse("0", cul)));
+__main_labwhich.Left=0;
 // Closest orbital distance is a(1-e). For example, a=1 and e=0.2 give 0.8.
 var__main_rv_s=(ToNumber(var__main_p_a) * (1d - ToNumber(var__main_p_e))).ToString(cul);
 __main_drawview();
@@ -148,7 +147,7 @@ return "";
 }
 string __main_mnusavegskyplacemark_click(){
 try{
-__main_generategsky(double.Parse("0", cul).ToString(cul));
+__main_generategsky("0");
 return "";
 }
 catch (System.Exception e358){
@@ -170,7 +169,7 @@ try{
 __local__main_ho=(0d - System.Math.Cos(ToNumber(var__main_d)) * System.Math.Sin(ToNumber(var__main_sl) - ToNumber(var__main_r))).ToString(cul);
 __local__main_gx=(System.Math.Sin(ToNumber(var__main_d)) * System.Math.Cos(ToNumber(var__main_gb)) - System.Math.Cos(ToNumber(var__main_d)) * System.Math.Cos(ToNumber(var__main_sl) - ToNumber(var__main_r)) * System.Math.Sin(ToNumber(var__main_gb))).ToString(cul);
 __local__main_t=(System.Math.Sin(ToNumber(var__main_d)) * System.Math.Sin(ToNumber(var__main_gb)) + System.Math.Cos(ToNumber(var__main_d)) * System.Math.Cos(ToNumber(var__main_sl) - ToNumber(var__main_r)) * System.Math.Cos(ToNumber(var__main_gb))).ToString(cul);
-var__main_az=((string)(__main_atnq(__local__main_ho, __local__main_gx)));
+var__main_az=__main_atnq(__local__main_ho, __local__main_gx);
 var__main_ho=System.Math.Atan(ToNumber(__local__main_t) / System.Math.Sqrt(ToNumber(__local__main_ho) * ToNumber(__local__main_ho) + ToNumber(__local__main_gx) * ToNumber(__local__main_gx))).ToString(cul);
 var__main_ret="";
 }
@@ -180,7 +179,7 @@ ShowError(e370, "__main_azimuth");
 return var__main_ret;}
 string __main_buttexosemi_click(){
 try{
-__main_labwhich.Left=((int)(double.Parse("80", cul)));
+__main_labwhich.Left=80;
 var__main_rv_s=var__main_p_a;
 __main_drawview();
 return "";
@@ -218,34 +217,18 @@ var var__main_ret="";
 try{
 // Gives x*y/rad rounded to one decimal place. An empty x or y gives 0, and an empty rad gives an
 // infinity or NaN.
-var__main_ret=System.Math.Round(ToNumber(var__main_x) * ToNumber(var__main_y) / ToNumber(var__main_rad), (int)(double.Parse("1", cul))).ToString(cul);
+var__main_ret=System.Math.Round(ToNumber(var__main_x) * ToNumber(var__main_y) / ToNumber(var__main_rad), 1).ToString(cul);
 }
 catch (System.Exception e374){
 ShowError(e374, "__main_field2lightyears");
 }
 return var__main_ret;}
 string __main_savecurrentcount(){
-string __local__main_p0="";
-string __local__main_p1="";
-string __local__main_p2="";
-string __local__main_p3="";
-string __local__main_p4="";
-string __local__main_p5="";
-string __local__main_p6="";
-string __local__main_p7="";
 try{
 // Overwrites lpcur.ini (append is false) with one comma-separated line. pc must hold at least 8
 // entries, or the indexing throws and ShowError runs.
 htStreams.Add("_main_c1",new CStreamWriter(System.IO.Path.Combine(b4pdir, "lpcur.ini"), false, System.Text.Encoding.UTF8));
-__local__main_p0=(((string[])var__main_pc)[0]);
-__local__main_p1=(((string[])var__main_pc)[1]);
-__local__main_p2=(((string[])var__main_pc)[2]);
-__local__main_p3=(((string[])var__main_pc)[3]);
-__local__main_p4=(((string[])var__main_pc)[4]);
-__local__main_p5=(((string[])var__main_pc)[5]);
-__local__main_p6=(((string[])var__main_pc)[6]);
-__local__main_p7=(((string[])var__main_pc)[7]);
-((System.IO.StreamWriter)htStreams["_main_c1"]).WriteLine(""+__local__main_p0 + "," + __local__main_p1 + "," + __local__main_p2 + "," + __local__main_p3 + "," + __local__main_p4 + "," + __local__main_p5 + "," + __local__main_p6 + "," + __local__main_p7 + "");
+((System.IO.StreamWriter)htStreams["_main_c1"]).WriteLine(var__main_pc[0] + "," + var__main_pc[1] + "," + var__main_pc[2] + "," + var__main_pc[3] + "," + var__main_pc[4] + "," + var__main_pc[5] + "," + var__main_pc[6] + "," + var__main_pc[7]);
 if (htStreams.Contains("_main_c1")) {
 ((IStream)htStreams["_main_c1"]).Close();htStreams.Remove("_main_c1");
 System.GC.Collect();
@@ -315,28 +298,28 @@ __main_coltype= new talleVex.talleVex.ColumnType();
 htControls.Add("__main_coltype",__main_coltype);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_coltype)){CEnhancedObject.htShemotAzamim.Add(__main_coltype,"__main_coltype");}
 htControls.Remove("__main_lv1");
-__main_lv1= new talleVex.talleVex.Listview(CEnhancedObject.GetControlStringOrRef("main", "frmExoList"), ((int)(double.Parse("-4", cul))), ((int)(double.Parse("20", cul))), ((int)(double.Parse("245", cul))), ((int)(double.Parse("250", cul))));
+__main_lv1= new talleVex.talleVex.Listview(CEnhancedObject.GetControlStringOrRef("main", "frmExoList"), -4, 20, 245, 250);
 htControls.Add("__main_lv1",__main_lv1);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_lv1)){CEnhancedObject.htShemotAzamim.Add(__main_lv1,"__main_lv1");}
 __main_lv1.FullRowSelect=true;
-__main_lv1.SetRowColor(System.Drawing.Color.FromArgb((int)(double.Parse("-16777216", cul))), System.Drawing.Color.FromArgb((int)(double.Parse(System.Drawing.Color.FromArgb((int)(double.Parse("80", cul)), (int)(double.Parse("80", cul)), (int)(double.Parse("80", cul))).ToArgb().ToString(cul), cul))));
-__main_lv1.FontColor=((System.Drawing.Color)(System.Drawing.Color.FromArgb((int)(double.Parse("-1", cul)))));
+__main_lv1.SetRowColor(System.Drawing.Color.FromArgb(-16777216), System.Drawing.Color.FromArgb(80, 80, 80));
+__main_lv1.FontColor=System.Drawing.Color.FromArgb(-1);
 __main_setlistcolumns();
 htControls.Remove("__main_lv2");
-__main_lv2= new talleVex.talleVex.Listview(CEnhancedObject.GetControlStringOrRef("main", "frmDetails"), ((int)(double.Parse("-4", cul))), ((int)(double.Parse("20", cul))), ((int)(double.Parse("245", cul))), ((int)(double.Parse("250", cul))));
+__main_lv2= new talleVex.talleVex.Listview(CEnhancedObject.GetControlStringOrRef("main", "frmDetails"), -4, 20, 245, 250);
 htControls.Add("__main_lv2",__main_lv2);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_lv2)){CEnhancedObject.htShemotAzamim.Add(__main_lv2,"__main_lv2");}
 __main_lv2.FullRowSelect=true;
-__main_lv2.SetRowColor(System.Drawing.Color.FromArgb((int)(double.Parse("-16777216", cul))), System.Drawing.Color.FromArgb((int)(double.Parse(System.Drawing.Color.FromArgb((int)(double.Parse("80", cul)), (int)(double.Parse("80", cul)), (int)(double.Parse("80", cul))).ToArgb().ToString(cul), cul))));
-__main_lv2.FontColor=((System.Drawing.Color)(System.Drawing.Color.FromArgb((int)(double.Parse("-1", cul)))));
-__main_lv2.AddColumn("Parameter", ((int)(double.Parse("120", cul))), ((int)(double.Parse("0", cul))), false, __main_coltype.NText);
-__main_lv2.AddColumn("Value", ((int)(double.Parse("120", cul))), ((int)(double.Parse("0", cul))), false, __main_coltype.NText);
-(((string[])var__main_objfile))[((int)(double.Parse("0", cul)))]="/exodata/keigai.csv";
-(((string[])var__main_objfile))[((int)(double.Parse("1", cul)))]="/exodata/transit.csv";
+__main_lv2.SetRowColor(System.Drawing.Color.FromArgb(-16777216), System.Drawing.Color.FromArgb(80, 80, 80));
+__main_lv2.FontColor=System.Drawing.Color.FromArgb(-1);
+__main_lv2.AddColumn("Parameter", 120, 0, false, __main_coltype.NText);
+__main_lv2.AddColumn("Value", 120, 0, false, __main_coltype.NText);
+((string[])var__main_objfile)[0]="/exodata/keigai.csv";
+((string[])var__main_objfile)[1]="/exodata/transit.csv";
 __main_loadexodatabase();
 // The hemisphere combos default to index 0, then saved values replace them if keigai.ini exists.
-__main_cmbgmew.SelectedIndex=((int)(double.Parse("0", cul)));
-__main_cmbgmns.SelectedIndex=((int)(double.Parse("0", cul)));
+__main_cmbgmew.SelectedIndex=0;
+__main_cmbgmns.SelectedIndex=0;
 __main_frmexo.show();
 if (System.IO.File.Exists(System.IO.Path.Combine(b4pdir, "keigai.ini"))) {
 // If keigai.ini has fewer than 10 comma fields, an index throws here. The resume path then skips
@@ -393,12 +376,12 @@ else {
 __main_mnubacklight.Enabled=false;
 __main_mnuminimize.Enabled=false;
 htControls.Remove("__main_flb");
-__main_flb= new FormLib.FormLib((System.Windows.Forms.Form)(object)CEnhancedObject.GetControlStringOrRef("main", "frmExo"), this);
+__main_flb= new FormLib.FormLib((System.Windows.Forms.Form)CEnhancedObject.GetControlStringOrRef("main", "frmExo"), this);
 htControls.Add("__main_flb",__main_flb);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_flb)){CEnhancedObject.htShemotAzamim.Add(__main_flb,"__main_flb");}
 __main_changefont();
 }
-__main_cmbtransit.SelectedIndex=((int)(double.Parse("0", cul)));
+__main_cmbtransit.SelectedIndex=0;
 // e is set to "0" before getdata, which reads it.
 var__main_e="0";
 __main_getdata();
@@ -416,9 +399,8 @@ catch (System.Exception e400){
 if (__local_errPointer>0){
 lastError=e400;
 err__main_app_start=__local_errPointer;
-b4p self = this;
-self.localVars=new string[]{__local__main_s9,__local__main_s2,__local__main_s6,__local__main_s3,__local__main_s7,__local__main_s0,__local__main_s4,__local__main_s8,__local__main_s1,__local__main_s5};
-EnhancedReturnString=(string)__main_app_start();
+localVars=new string[]{__local__main_s9,__local__main_s2,__local__main_s6,__local__main_s3,__local__main_s7,__local__main_s0,__local__main_s4,__local__main_s8,__local__main_s1,__local__main_s5};
+EnhancedReturnString=__main_app_start();
 }
 else {
 ShowError(e400, "__main_app_start");

@@ -34,7 +34,7 @@ public partial class b4p
             __main_frmtransitview.drawImage(__main_frmtransitview.graphics, Other.GetBitmapFromString("star-" + Other.SubString(var__main_s_sp, 0, 1) + ".jpg"), (int)(120 - ((s6) == "" ? 0 : double.Parse(s6, cul))), (int)(130 - ((s6) == "" ? 0 : double.Parse(s6, cul))), (int)(120 + ((s6) == "" ? 0 : double.Parse(s6, cul))), (int)(130 + ((s6) == "" ? 0 : double.Parse(s6, cul))));
             // The planet is drawn as a filled, nearly black disc centred horizontally on the star
             // (x = 120) and shifted down by the impact offset s5.
-            __main_frmtransitview.circle(__main_frmtransitview.graphics, 120, (int)(130 + ((s5) == "" ? 0 : double.Parse(s5, cul))), (int)((s3) == "" ? 0 : double.Parse(s3, cul)), System.Drawing.Color.FromArgb((int)(double)System.Drawing.Color.FromArgb(4, 4, 4).ToArgb()), true);
+            __main_frmtransitview.circle(__main_frmtransitview.graphics, 120, (int)(130 + ((s5) == "" ? 0 : double.Parse(s5, cul))), (int)((s3) == "" ? 0 : double.Parse(s3, cul)), System.Drawing.Color.FromArgb(4, 4, 4), true);
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Duration: " + __main_min2time(var__main_p_td), 8, 5, 23, 400, 400, System.Drawing.Color.FromArgb(-1));
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Inclination: " + var__main_p_in + '°'.ToString(cul), 8, 5, 36, 400, 400, System.Drawing.Color.FromArgb(-1));
             // The depth shown is (planet radius / star radius) squared times 100, the share of the
@@ -119,15 +119,15 @@ public partial class b4p
         string result;
         try
         {
-            ((string[])var__main_loc)[0] = ((System.Windows.Forms.ListControl)__main_cmbgmew).SelectedIndex.ToString(cul);
+            ((string[])var__main_loc)[0] = __main_cmbgmew.SelectedIndex.ToString(cul);
             ((string[])var__main_loc)[1] = __main_numlondeg.Value.ToString(cul);
             ((string[])var__main_loc)[2] = __main_numlonmin.Value.ToString(cul);
             ((string[])var__main_loc)[3] = __main_numlonsec.Value.ToString(cul);
-            ((string[])var__main_loc)[4] = ((System.Windows.Forms.ListControl)__main_cmbgmns).SelectedIndex.ToString(cul);
+            ((string[])var__main_loc)[4] = __main_cmbgmns.SelectedIndex.ToString(cul);
             ((string[])var__main_loc)[5] = __main_numlatdeg.Value.ToString(cul);
             ((string[])var__main_loc)[6] = __main_numlatmin.Value.ToString(cul);
             ((string[])var__main_loc)[7] = __main_numlatsec.Value.ToString(cul);
-            ((string[])var__main_loc)[8] = ((System.Windows.Forms.Control)__main_txtzt).Text;
+            ((string[])var__main_loc)[8] = __main_txtzt.Text;
             ((string[])var__main_loc)[9] = __main_numsv.Value.ToString(cul);
             // Runs after every field is stored, so the derived location uses the complete new set
             // and never a mix of old and new values.

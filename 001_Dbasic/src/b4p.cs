@@ -476,48 +476,48 @@ namespace Dbasic
 			try {
 			__main_labdetails.Text = " Units";
 			__main_lv2.RemoveAllRows();
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "1 Year";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = "365.25d = 31557600s";
+			((string[])var__main_data)[0] = "1 Year";
+			((string[])var__main_data)[1] = "365.25d = 31557600s";
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "Astronomical unit (AU)";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = ((("N3".ToLower(cul)[0] == 'd') ?
+			((string[])var__main_data)[0] = "Astronomical unit (AU)";
+			((string[])var__main_data)[1] = ((("N3".ToLower(cul)[0] == 'd') ?
 				((int)(var__main_au == "" ? 0 : System.Convert.ToDecimal(var__main_au,cul))) : (var__main_au == "" ? 0 : System.Convert.ToDouble(var__main_au,cul))).ToString("N3".ToLower(cul),cul) +
 				" km");
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "Light-year";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = "0.306607 parsec";
+			((string[])var__main_data)[0] = "Light-year";
+			((string[])var__main_data)[1] = "0.306607 parsec";
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = "63,242.18 AU";
+			((string[])var__main_data)[0] = "";
+			((string[])var__main_data)[1] = "63,242.18 AU";
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "Speed of light";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = "299,792.458 km/s";
+			((string[])var__main_data)[0] = "Speed of light";
+			((string[])var__main_data)[1] = "299,792.458 km/s";
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "Earth radius (eqt)";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = "6,378.137 km";
+			((string[])var__main_data)[0] = "Earth radius (eqt)";
+			((string[])var__main_data)[1] = "6,378.137 km";
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "Earth mass";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = "5.9742e+27g";
+			((string[])var__main_data)[0] = "Earth mass";
+			((string[])var__main_data)[1] = "5.9742e+27g";
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "Jupiter mass";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = var__main_m_jup + "g";
+			((string[])var__main_data)[0] = "Jupiter mass";
+			((string[])var__main_data)[1] = var__main_m_jup + "g";
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "Jupiter radius (eqt)";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = var__main_r_jup + "km";
+			((string[])var__main_data)[0] = "Jupiter radius (eqt)";
+			((string[])var__main_data)[1] = var__main_r_jup + "km";
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "Sun mass";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = var__main_m_sun + "g";
+			((string[])var__main_data)[0] = "Sun mass";
+			((string[])var__main_data)[1] = var__main_m_sun + "g";
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "Sun radius (eqt)";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = ((("N0".ToLower(cul)[0] == 'd') ?
+			((string[])var__main_data)[0] = "Sun radius (eqt)";
+			((string[])var__main_data)[1] = ((("N0".ToLower(cul)[0] == 'd') ?
 				((int)(var__main_r_sol == "" ? 0 : System.Convert.ToDecimal(var__main_r_sol,cul))) : (var__main_r_sol == "" ? 0 : System.Convert.ToDouble(var__main_r_sol,cul))).ToString("N0".ToLower(cul),cul) +
 				"km");
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = var__main_r_sol_au + " AU";
+			((string[])var__main_data)[0] = "";
+			((string[])var__main_data)[1] = var__main_r_sol_au + " AU";
 			__main_lv2.AddRow((string[])var__main_data);
-			((string[])var__main_data)[(int)(0 == 0 ? 0 : System.Convert.ToDouble(0,cul))] = "Gravitation constant";
-			((string[])var__main_data)[(int)(1 == 0 ? 0 : System.Convert.ToDouble(1,cul))] = var__main_gg + "cm" +
+			((string[])var__main_data)[0] = "Gravitation constant";
+			((string[])var__main_data)[1] = var__main_gg + "cm" +
 				'³'.ToString(cul) + "/g/s" + '²'.ToString(cul);
 			__main_lv2.AddRow((string[])var__main_data);
 			__main_mnuswitchstar.Enabled = true;
