@@ -31,9 +31,9 @@ namespace Dbasic
 				var__main_m = ((((var__main_rt == "") ? 0 : double.Parse(var__main_rt, cul)) - ((var__main_h == "") ? 0 : double.Parse(var__main_h, cul))) * 59.9999).ToString(cul);
 				// Only the fractional minutes feed the seconds, with the same 59.9999 factor.
 				var__main_ss = (((((var__main_m == "") ? 0 : double.Parse(var__main_m, cul)) - Math.Floor(((var__main_m == "") ? 0 : double.Parse(var__main_m, cul)))) * 59.9999)).ToString(cul);
-				// "d2" starts with 'd', so the integer branch is always taken. Minutes and seconds
-				// are truncated, not rounded, and padded to two digits, e.g. 7.9 shows as 07.
-				var__main_s_hhmm = (("D2".ToLower(cul)[0] == 'd')?((int)((var__main_m == "") ? 0 : double.Parse(var__main_m, cul))).ToString("D2".ToLower(cul), cul):((var__main_m == "") ? 0 : double.Parse(var__main_m, cul)).ToString("D2".ToLower(cul), cul)) + "m" + (("D2".ToLower(cul)[0] == 'd')?((int)((var__main_ss == "") ? 0 : double.Parse(var__main_ss, cul))).ToString("D2".ToLower(cul), cul):((var__main_ss == "") ? 0 : double.Parse(var__main_ss, cul)).ToString("D2".ToLower(cul), cul)) + "s";
+				// Minutes and seconds are truncated, not rounded, and padded to two digits, e.g. 7.9
+				// shows as 07.
+				var__main_s_hhmm = ((int)((var__main_m == "") ? 0 : double.Parse(var__main_m, cul))).ToString("d2", cul) + "m" + ((int)((var__main_ss == "") ? 0 : double.Parse(var__main_ss, cul))).ToString("d2", cul) + "s";
 				return var__main_s_hhmm;
 			}
 			catch(Exception err)
@@ -153,9 +153,8 @@ namespace Dbasic
 				var__main_s_et = var__main_s_et + __main_jddatetime(var__main_s_timef, "1") + " Local Time\r\n";
 				// Distance in light years times 365.25 is the light travel time in days. Dividing
 				// by var__main_pe gives how many orbits have passed since the light left the star.
-				// "n0" does not start with 'd', so the double branch with group separators is
-				// used.
-				var__main_s_et = var__main_s_et + "The " + (("N0".ToLower(cul)[0] == 'd')?((int)(((var__main_s_d == "") ? 0 : double.Parse(var__main_s_d, cul)) * 365.25 / ((var__main_pe == "") ? 0 : double.Parse(var__main_pe, cul)))).ToString("N0".ToLower(cul), cul):(((var__main_s_d == "") ? 0 : double.Parse(var__main_s_d, cul)) * 365.25 / ((var__main_pe == "") ? 0 : double.Parse(var__main_pe, cul))).ToString("N0".ToLower(cul), cul)) + "th transit ago.";
+				// The count is shown with group separators.
+				var__main_s_et = var__main_s_et + "The " + (((var__main_s_d == "") ? 0 : double.Parse(var__main_s_d, cul)) * 365.25 / ((var__main_pe == "") ? 0 : double.Parse(var__main_pe, cul))).ToString("n0", cul) + "th transit ago.";
 				__main_labe.Text = var__main_s_et;
 				return "";
 			}

@@ -16,12 +16,6 @@ namespace Dbasic {
 			string var__main_b = "";
 			string var__main_d = "";
 			string var__main_r = "";
-			string var__main_z = "";
-			string var__main_f = "";
-			string var__main_g = "";
-			string var__main_e = "";
-			string var__main_q = "";
-			string var__main_h = "";
 			try {
 				{
 					var__main_r = Math.Floor(Math.Abs((var__main_x==""?0d:double.Parse(var__main_x, cul)))).ToString(cul);
@@ -33,15 +27,15 @@ namespace Dbasic {
 						{
 							return 	string.Concat(new string[] {"+"
 							,
-							(((	var__main_f = "D2".ToLower(cul)) == "" ? '-' : var__main_f[0]) == 'd' ? ((int)(var__main_r=="" 		? 0d : double.Parse(var__main_r, cul))).ToString(var__main_f, cul) : ((var__main_r=="" 		? 0d : double.Parse(var__main_r, cul))).ToString(var__main_f, cul))
+							((int)(var__main_r=="" 		? 0d : double.Parse(var__main_r, cul))).ToString("d2", cul)
 							,
 							'°'.ToString(cul)
 							,
-							(((	var__main_q = "D2".ToLower(cul)) == "" ? '-' : var__main_q[0]) == 'd' ? ((int)Math.Floor((var__main_b=="" 		? 0d : double.Parse(var__main_b, cul)))).ToString(var__main_q, cul) : Math.Floor((var__main_b=="" 		? 0d : double.Parse(var__main_b, cul))).ToString(var__main_q, cul))
+							((int)Math.Floor((var__main_b=="" 		? 0d : double.Parse(var__main_b, cul)))).ToString("d2", cul)
 							,
 							"'"
 							,
-							(((	var__main_h = "D2".ToLower(cul)) == "" ? '-' : var__main_h[0]) == 'd' ? ((int)Math.Floor((var__main_d=="" 		? 0d : double.Parse(var__main_d, cul)))).ToString(var__main_h, cul) : Math.Floor((var__main_d=="" 		? 0d : double.Parse(var__main_d, cul))).ToString(var__main_h, cul))
+							((int)Math.Floor((var__main_d=="" 		? 0d : double.Parse(var__main_d, cul)))).ToString("d2", cul)
 							,
 							'"'.ToString(cul)});
 						}
@@ -51,15 +45,15 @@ namespace Dbasic {
 							var__main_r = Math.Abs((var__main_r==""?0d:double.Parse(var__main_r, cul))).ToString(cul);
 							return 	string.Concat(new string[] {"-"
 							,
-							((	var__main_z = "D2".ToLower(cul)) == "" ? '-' : var__main_z[0]) == 'd' ? ((int)(var__main_r=="" 	? 0d : double.Parse(var__main_r, cul))).ToString(var__main_z, cul) : ((var__main_r=="" 	? 0d : double.Parse(var__main_r, cul))).ToString(var__main_z, cul)
+							((int)(var__main_r=="" 	? 0d : double.Parse(var__main_r, cul))).ToString("d2", cul)
 							,
 							'°'.ToString(cul)
 							,
-							((	var__main_e = "D2".ToLower(cul)) == "" ? '-' : var__main_e[0]) == 'd' ? ((int)Math.Floor((var__main_b=="" 	? 0d : double.Parse(var__main_b, cul)))).ToString(var__main_e, cul) : Math.Floor((var__main_b=="" 	? 0d : double.Parse(var__main_b, cul))).ToString(var__main_e, cul)
+							((int)Math.Floor((var__main_b=="" 	? 0d : double.Parse(var__main_b, cul)))).ToString("d2", cul)
 							,
 							"'"
 							,
-							((	var__main_g = "D2".ToLower(cul)) == "" ? '-' : var__main_g[0]) == 'd' ? ((int)Math.Floor((var__main_d=="" 	? 0d : double.Parse(var__main_d, cul)))).ToString(var__main_g, cul) : Math.Floor((var__main_d=="" 	? 0d : double.Parse(var__main_d, cul))).ToString(var__main_g, cul)
+							((int)Math.Floor((var__main_d=="" 	? 0d : double.Parse(var__main_d, cul)))).ToString("d2", cul)
 							,
 							'"'.ToString(cul)});
 						}

@@ -62,7 +62,7 @@ namespace Dbasic {
                 ((string[])var__main_data)[1] = Math.Round((var__main_p_a == "" ? 0 : double.Parse(var__main_p_a, cul)) * (1 + (var__main_p_e == "" ? 0 : double.Parse(var__main_p_e, cul))), 4).ToString(cul) + " AU";
                 __main_lv2.AddRow((string[])var__main_data);
                 ((string[])var__main_data)[0] = "Orbit length";
-                ((string[])var__main_data)[1] = ((!("N2".ToLower(cul) == ("d"))) ? (((var__main_p_vl == "" ? 0 : double.Parse(var__main_p_vl, cul)) / 1000000).ToString("N2".ToLower(cul), cul)) : (((int)((var__main_p_vl == "" ? 0 : double.Parse(var__main_p_vl, cul)) / 1000000)).ToString("N2".ToLower(cul), cul))) + " mio km";
+                ((string[])var__main_data)[1] = ((var__main_p_vl == "" ? 0 : double.Parse(var__main_p_vl, cul)) / 1000000).ToString("n2", cul) + " mio km";
                 __main_lv2.AddRow((string[])var__main_data);
                 ((string[])var__main_data)[0] = "Perihelion orbit speed";
                 ((string[])var__main_data)[1] = Math.Round((var__main_p_vp == "" ? 0 : double.Parse(var__main_p_vp, cul)), 1).ToString(cul) + " km/s";

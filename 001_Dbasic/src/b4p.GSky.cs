@@ -327,15 +327,10 @@ namespace Dbasic {
 				
 				var__main_seconds = (((var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul))-Math.Floor((var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul))))*59.9999).ToString(cul);
 				
-					// "d2" starts with 'd', so the integer branch is always the one taken. Each
-					// part is zero-padded to two digits, as in 06h05m09s.
-					return ("D2".ToLower(cul)[0] != 'd' ? 
-						(var__main_hours=="" ? 0 : double.Parse(var__main_hours, cul)).ToString("D2".ToLower(cul), cul) :
-					((int)(var__main_hours=="" ? 0 : double.Parse(var__main_hours, cul))).ToString("D2".ToLower(cul), cul)) + "h" + (("D2".ToLower(cul)[0] != 'd' ? 
-						Math.Floor((var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul))).ToString("D2".ToLower(cul), cul) :
-					((int)Math.Floor((var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul)))).ToString("D2".ToLower(cul), cul))) + "m" + (("D2".ToLower(cul)[0] != 'd' ? 
-						Math.Floor((var__main_seconds=="" ? 0 : double.Parse(var__main_seconds, cul))).ToString("D2".ToLower(cul), cul) :
-					((int)Math.Floor((var__main_seconds=="" ? 0 : double.Parse(var__main_seconds, cul)))).ToString("D2".ToLower(cul), cul))) + "s";
+					// Each part is zero-padded to two digits, as in 06h05m09s.
+					return ((int)(var__main_hours=="" ? 0 : double.Parse(var__main_hours, cul))).ToString("d2", cul) + "h" +
+					((int)Math.Floor((var__main_minutes=="" ? 0 : double.Parse(var__main_minutes, cul)))).ToString("d2", cul) + "m" +
+					((int)Math.Floor((var__main_seconds=="" ? 0 : double.Parse(var__main_seconds, cul)))).ToString("d2", cul) + "s";
 				
 				
 			} catch (Exception e) {
@@ -465,9 +460,7 @@ namespace Dbasic {
 				__main_drawview();
 				// refresh view
 				
-				__main_labauwide.Text = ("N3".ToLower(cul)[0] != 'd' ? 
-					((double)__main_numexofov.Value * (var__main_rv_s=="" ? 0 : double.Parse(var__main_rv_s, cul)) / (var__main_rad=="" ? 0 : double.Parse(var__main_rad, cul))).ToString("N3".ToLower(cul), cul) :
-					((int)((double)__main_numexofov.Value * (var__main_rv_s=="" ? 0 : double.Parse(var__main_rv_s, cul)) / (var__main_rad=="" ? 0 : double.Parse(var__main_rad, cul)))).ToString("N3".ToLower(cul), cul))
+				__main_labauwide.Text = ((double)__main_numexofov.Value * (var__main_rv_s=="" ? 0 : double.Parse(var__main_rv_s, cul)) / (var__main_rad=="" ? 0 : double.Parse(var__main_rad, cul))).ToString("n3", cul)
 					 + "AU";
 				
 				return "";

@@ -80,10 +80,10 @@ namespace Dbasic
 				switch(var__main_modus)
 				{
 					case "1":
-						functionReturnValue = var__main_r + "/" + ((int)(ToNumber(var__main_n))).ToString(("D2").ToLower(cul), cul) + "/" + ((int)(ToNumber(var__main_s))).ToString(("D2").ToLower(cul), cul) + " " + __main_hours2hhmm(var__main_m);
+						functionReturnValue = var__main_r + "/" + ((int)(ToNumber(var__main_n))).ToString("d2", cul) + "/" + ((int)(ToNumber(var__main_s))).ToString("d2", cul) + " " + __main_hours2hhmm(var__main_m);
 						break;
 					case "2":
-						functionReturnValue = ((int)(ToNumber(var__main_n))).ToString(("D2").ToLower(cul), cul) + "/" + ((int)(ToNumber(var__main_s))).ToString(("D2").ToLower(cul), cul);
+						functionReturnValue = ((int)(ToNumber(var__main_n))).ToString("d2", cul) + "/" + ((int)(ToNumber(var__main_s))).ToString("d2", cul);
 						break;
 					case "3":
 						functionReturnValue = __main_hours2hhmm(var__main_m);
@@ -283,7 +283,7 @@ namespace Dbasic
 					__main_frmexomass.drawString(__main_frmexomass.graphics,var__main_bar, 8.0D, (int) (2.0D + ToNumber(var__main_i) * ToNumber(var__main_vx) - 1.5D * var__main_bar.Length), (int) (219.0D - (ToNumber(var__main_bar) * ToNumber(var__main_u) + 15.0D)), 400, 400, Color.FromArgb(-10496));
 					__main_frmexomass.drawString(__main_frmexomass.graphics, var__main_i, 8.0D, (int) (10.0D + ToNumber(var__main_i) * ToNumber(var__main_vx) - 1.5 * var__main_i.Length), 225, 400, 400, Color.FromArgb(-1));
 				}
-				__main_frmexomass.drawString(__main_frmexomass.graphics,"Average: " + (ToNumber(var__main_yy) / ToNumber(var__main_l)).ToString(("F1").ToLower(cul), cul) + var__main_unit, 9.0D, 5, 25, 400, 400, Color.FromArgb(-1));
+				__main_frmexomass.drawString(__main_frmexomass.graphics,"Average: " + (ToNumber(var__main_yy) / ToNumber(var__main_l)).ToString("f1", cul) + var__main_unit, 9.0D, 5, 25, 400, 400, Color.FromArgb(-1));
 				__main_frmexomass.drawString(__main_frmexomass.graphics,var__main_unit, 8.0D, 217, 225, 400, 400, Color.FromArgb(-1));
 				var__main_bar = ((string[]) var__main_dis)[(14)] ?? "";
 				// Bin 14 is drawn separately as the open-ended "13 and above" bar after the axis

@@ -45,11 +45,11 @@ public partial class b4p
             // a = 0.05 AU gives 9.3%.
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Geom: " + System.Math.Round(((var__main_r_sol_au) == "" ? 0 : double.Parse(var__main_r_sol_au, cul)) * ((var__main_s_rd) == "" ? 0 : double.Parse(var__main_s_rd, cul)) / ((var__main_p_a) == "" ? 0 : double.Parse(var__main_p_a, cul)) * 100, 3).ToString(cul) + "%", 8, 155, 36, 400, 400, System.Drawing.Color.FromArgb(-1));
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "PLANET", 8, 5, 209, 400, 400, System.Drawing.Color.FromArgb(-1));
-            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "r = " + (((var__main_p_rd) == "" ? 0 : double.Parse(var__main_p_rd, cul)) * ((var__main_r_jup) == "" ? 0 : double.Parse(var__main_r_jup, cul))).ToString("N0".ToLower(cul), cul) + "km", 8, 5, 222, 400, 400, System.Drawing.Color.FromArgb(-1));
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "r = " + (((var__main_p_rd) == "" ? 0 : double.Parse(var__main_p_rd, cul)) * ((var__main_r_jup) == "" ? 0 : double.Parse(var__main_r_jup, cul))).ToString("n0", cul) + "km", 8, 5, 222, 400, 400, System.Drawing.Color.FromArgb(-1));
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "M = " + var__main_p_m + "Mj", 8, 5, 235, 400, 400, System.Drawing.Color.FromArgb(-1));
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "P = " + var__main_pe + "d", 8, 5, 248, 400, 400, System.Drawing.Color.FromArgb(-1));
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "STAR", 8, 140, 222, 400, 400, System.Drawing.Color.FromArgb(-1));
-            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "r = " + (((var__main_s_rd) == "" ? 0 : double.Parse(var__main_s_rd, cul)) * ((var__main_r_sol) == "" ? 0 : double.Parse(var__main_r_sol, cul))).ToString("N0".ToLower(cul), cul) + "km", 8, 140, 235, 400, 400, System.Drawing.Color.FromArgb(-1));
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "r = " + (((var__main_s_rd) == "" ? 0 : double.Parse(var__main_s_rd, cul)) * ((var__main_r_sol) == "" ? 0 : double.Parse(var__main_r_sol, cul))).ToString("n0", cul) + "km", 8, 140, 235, 400, 400, System.Drawing.Color.FromArgb(-1));
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "M = " + var__main_s_m + "Ms", 8, 140, 248, 400, 400, System.Drawing.Color.FromArgb(-1));
             // Black is set as the transparent colour, so the cleared background of the fore layer
             // lets the form beneath show through.
@@ -90,17 +90,13 @@ public partial class b4p
     {
         string result = "";
         string s2 = "";
-        string s3 = "";
-        string s4 = "";
         string s5 = "";
         try
         {
             s2 = System.Math.Floor(((var__main_x) == "" ? 0 : double.Parse(var__main_x, cul))).ToString(cul);
             s5 = ((((var__main_x) == "" ? 0 : double.Parse(var__main_x, cul)) - ((s2) == "" ? 0 : double.Parse(s2, cul))) * 60).ToString(cul);
-            // The lowercased format "d2" starts with 'd', so both parts always take the integer
-            // branch and are zero-padded to two digits.
-            s3 = ((((s4 = "D2".ToLower(cul))[0] == 'd') ? ((int)((s2) == "" ? 0 : double.Parse(s2, cul))).ToString(s4, cul) : ((s2) == "" ? 0 : double.Parse(s2, cul)).ToString(s4, cul)) + ":" + ((((s4 = "D2".ToLower(cul))[0] == 'd') ? ((int)((s5) == "" ? 0 : double.Parse(s5, cul))).ToString(s4, cul) : ((s5) == "" ? 0 : double.Parse(s5, cul)).ToString(s4, cul))));
-            result = (s3);
+            // Both parts are zero-padded to two digits.
+            result = ((int)((s2) == "" ? 0 : double.Parse(s2, cul))).ToString("d2", cul) + ":" + ((int)((s5) == "" ? 0 : double.Parse(s5, cul))).ToString("d2", cul);
         }
         catch (System.Exception e) {
             ShowError(e, "__main_hours2hhmm");
@@ -161,7 +157,6 @@ public partial class b4p
     {
         string result = "";
         string s3 = "";
-        string s5 = "";
         try
         {
             double s4 = ((var__main_x) == "" ? 0 : double.Parse(var__main_x, cul)) * 86400000 * 10000;
@@ -171,17 +166,15 @@ public partial class b4p
             __main_azimuth(var__main_exo_ra, var__main_exo_de);
             // Airmass is sec(zenith distance). pi4 minus ho is taken as the zenith angle, so at
             // 30° altitude the result is 2.0.
-            double s6 = System.Math.Round(1 / System.Math.Cos(((var__main_pi4) == "" ? 0 : double.Parse(var__main_pi4, cul)) - ((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul))), 1);
-            s3 = (s6).ToString(cul);
+            s3 = System.Math.Round(1 / System.Math.Cos(((var__main_pi4) == "" ? 0 : double.Parse(var__main_pi4, cul)) - ((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul))), 1).ToString(cul);
             // Below about 0.08 rad (about 4.6°) the secant is shown as "-", since near the horizon
             // it grows without bound and turns negative below it.
             if (((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul)) < 0.08)
             {
                 s3 = "-";
             }
-            // "n1" does not start with 'd', so the double branch is always used. Altitude and
-            // azimuth are converted from radians to degrees with one decimal.
-            result = ((((s5 = "N1".ToLower(cul))[0] == 'd') ? ((int)(((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(s5, cul) : (((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul))).ToString(s5, cul)) + "/" + ((((s5 = "N1".ToLower(cul))[0] == 'd') ? ((int)(((var__main_az) == "" ? 0 : double.Parse(var__main_az, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul)))).ToString(s5, cul) : (((var__main_az) == "" ? 0 : double.Parse(var__main_az, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul))).ToString(s5, cul))) + '°'.ToString(cul) + "/" + s3);
+            // Altitude and azimuth are converted from radians to degrees with one decimal.
+            result = ((((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul))).ToString("n1", cul) + "/" + (((var__main_az) == "" ? 0 : double.Parse(var__main_az, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul))).ToString("n1", cul) + '°'.ToString(cul) + "/" + s3);
         }
         catch (System.Exception e) {
             ShowError(e, "__main_addaltitude");

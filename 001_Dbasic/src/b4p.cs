@@ -480,8 +480,7 @@ namespace Dbasic
 			((string[])var__main_data)[1] = "365.25d = 31557600s";
 			__main_lv2.AddRow((string[])var__main_data);
 			((string[])var__main_data)[0] = "Astronomical unit (AU)";
-			((string[])var__main_data)[1] = ((("N3".ToLower(cul)[0] == 'd') ?
-				((int)(var__main_au == "" ? 0 : System.Convert.ToDecimal(var__main_au,cul))) : (var__main_au == "" ? 0 : System.Convert.ToDouble(var__main_au,cul))).ToString("N3".ToLower(cul),cul) +
+			((string[])var__main_data)[1] = ((var__main_au == "" ? 0 : System.Convert.ToDouble(var__main_au,cul)).ToString("n3",cul) +
 				" km");
 			__main_lv2.AddRow((string[])var__main_data);
 			((string[])var__main_data)[0] = "Light-year";
@@ -509,8 +508,7 @@ namespace Dbasic
 			((string[])var__main_data)[1] = var__main_m_sun + "g";
 			__main_lv2.AddRow((string[])var__main_data);
 			((string[])var__main_data)[0] = "Sun radius (eqt)";
-			((string[])var__main_data)[1] = ((("N0".ToLower(cul)[0] == 'd') ?
-				((int)(var__main_r_sol == "" ? 0 : System.Convert.ToDecimal(var__main_r_sol,cul))) : (var__main_r_sol == "" ? 0 : System.Convert.ToDouble(var__main_r_sol,cul))).ToString("N0".ToLower(cul),cul) +
+			((string[])var__main_data)[1] = ((var__main_r_sol == "" ? 0 : System.Convert.ToDouble(var__main_r_sol,cul)).ToString("n0",cul) +
 				"km");
 			__main_lv2.AddRow((string[])var__main_data);
 			((string[])var__main_data)[0] = "";
@@ -585,12 +583,9 @@ namespace Dbasic
 		/// </summary>
 		private string __main_min2time(string var__main_x)
 			{
-			string m1;
 			string m2;
 			string m3;
-			string m4;
 			string m5;
-			string m6;
 			try {
 			// Floor keeps whole hours. For negative input this rounds toward minus infinity, while
 			// the minute and second parts are later cut toward zero by the int cast.
@@ -599,13 +594,10 @@ namespace Dbasic
 			// Seconds come from the fractional minutes. The int cast below truncates them, so 59.9
 			// s is shown as 59.
 			m5 = (((m3 == "" ? 0 : System.Convert.ToDouble(m3,cul)) - System.Math.Floor((m3 == "" ? 0 : System.Convert.ToDouble(m3,cul)))) * 60).ToString(cul);
-			// Each "D2" part pads to two digits. Hours of 100 or more simply print more digits.
-			return ((((m6 = "D2".ToLower(cul))[0] == 'd') ?
-				((int)(m2 == "" ? 0 : System.Convert.ToDouble(m2,cul))).ToString(m6,cul) : (m2 == "" ? 0 : System.Convert.ToDouble(m2,cul)).ToString(m6,cul)) +
-				"h" + (((m4 = "D2".ToLower(cul))[0] == 'd') ?
-				((int)(m3 == "" ? 0 : System.Convert.ToDouble(m3,cul))).ToString(m4,cul) : (m3 == "" ? 0 : System.Convert.ToDouble(m3,cul)).ToString(m4,cul)) + "m" +
-				(((m6 = "D2".ToLower(cul))[0] == 'd') ?
-				((int)(m5 == "" ? 0 : System.Convert.ToDouble(m5,cul))).ToString(m6,cul) : (m5 == "" ? 0 : System.Convert.ToDouble(m5,cul)).ToString(m6,cul)) +
+			// Each "d2" part pads to two digits. Hours of 100 or more simply print more digits.
+			return (((int)(m2 == "" ? 0 : System.Convert.ToDouble(m2,cul))).ToString("d2",cul) +
+				"h" + ((int)(m3 == "" ? 0 : System.Convert.ToDouble(m3,cul))).ToString("d2",cul) + "m" +
+				((int)(m5 == "" ? 0 : System.Convert.ToDouble(m5,cul))).ToString("d2",cul) +
 				"s"); } 
 			catch (System.Exception e) 
 				{ 
