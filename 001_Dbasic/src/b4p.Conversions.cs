@@ -29,7 +29,7 @@ namespace Dbasic {
 							,
 							((int)(var__main_r=="" 		? 0d : double.Parse(var__main_r, cul))).ToString("d2", cul)
 							,
-							'°'.ToString(cul)
+							"°"
 							,
 							((int)Math.Floor((var__main_b=="" 		? 0d : double.Parse(var__main_b, cul)))).ToString("d2", cul)
 							,
@@ -37,7 +37,7 @@ namespace Dbasic {
 							,
 							((int)Math.Floor((var__main_d=="" 		? 0d : double.Parse(var__main_d, cul)))).ToString("d2", cul)
 							,
-							'"'.ToString(cul)});
+							"\""});
 						}
 					}
 					else{
@@ -47,7 +47,7 @@ namespace Dbasic {
 							,
 							((int)(var__main_r=="" 	? 0d : double.Parse(var__main_r, cul))).ToString("d2", cul)
 							,
-							'°'.ToString(cul)
+							"°"
 							,
 							((int)Math.Floor((var__main_b=="" 	? 0d : double.Parse(var__main_b, cul)))).ToString("d2", cul)
 							,
@@ -55,7 +55,7 @@ namespace Dbasic {
 							,
 							((int)Math.Floor((var__main_d=="" 	? 0d : double.Parse(var__main_d, cul)))).ToString("d2", cul)
 							,
-							'"'.ToString(cul)});
+							"\""});
 						}
 					}
 				}

@@ -41,7 +41,7 @@ namespace Dbasic {
                 ((string[])var__main_data)[1] = var__main_p_v + " m/s";
                 __main_lv2.AddRow((string[])var__main_data);
                 ((string[])var__main_data)[0] = "Equilibrium temperature";
-                ((string[])var__main_data)[1] = Math.Round((var__main_tem_a == "" ? 0 : double.Parse(var__main_tem_a, cul)) - 273, 0).ToString(cul) + " to " + Math.Round((var__main_tem_p == "" ? 0 : double.Parse(var__main_tem_p, cul)) - 273, 0).ToString(cul) + '°'.ToString(cul) + "C (A=0.5)";
+                ((string[])var__main_data)[1] = Math.Round((var__main_tem_a == "" ? 0 : double.Parse(var__main_tem_a, cul)) - 273, 0).ToString(cul) + " to " + Math.Round((var__main_tem_p == "" ? 0 : double.Parse(var__main_tem_p, cul)) - 273, 0).ToString(cul) + "°C (A=0.5)";
                 __main_lv2.AddRow((string[])var__main_data);
                 ((string[])var__main_data)[0] = "Orbital period";
                 ((string[])var__main_data)[1] = var__main_p_p + " days";
@@ -89,7 +89,7 @@ namespace Dbasic {
                 }
                 else {
                     ((string[])var__main_data)[0] = "Host star size";
-                    ((string[])var__main_data)[1] = Math.Round(((var__main_rad_sol_min == "" ? 0 : double.Parse(var__main_rad_sol_min, cul)) / 60), 2).ToString(cul) + "-" + Math.Round(((var__main_rad_sol_max == "" ? 0 : double.Parse(var__main_rad_sol_max, cul)) / 60), 2).ToString(cul) + '°'.ToString(cul);
+                    ((string[])var__main_data)[1] = Math.Round(((var__main_rad_sol_min == "" ? 0 : double.Parse(var__main_rad_sol_min, cul)) / 60), 2).ToString(cul) + "-" + Math.Round(((var__main_rad_sol_max == "" ? 0 : double.Parse(var__main_rad_sol_max, cul)) / 60), 2).ToString(cul) + "°";
                     __main_lv2.AddRow((string[])var__main_data);
                 }
                 // Only the planet view is active at this point, so switching to the star view is
@@ -393,13 +393,13 @@ namespace Dbasic {
                 ((string[])var__main_data)[1] = var__main_s_sp + " (B-V " + var__main_s_b + ")";
                 __main_lv2.AddRow((string[])var__main_data);
                 ((string[])var__main_data)[0] = "Eff temperature";
-                ((string[])var__main_data)[1] = var__main_s_tf + '°'.ToString(cul) + "K";
+                ((string[])var__main_data)[1] = var__main_s_tf + "°K";
                 __main_lv2.AddRow((string[])var__main_data);
                 ((string[])var__main_data)[0] = "Equilibrium distance";
-                ((string[])var__main_data)[1] = Math.Round(var__main_s_rm == "" ? 0 : double.Parse(var__main_s_rm, cul), 3).ToString(cul) + "AU (27" + '°'.ToString(cul) + "C)";
+                ((string[])var__main_data)[1] = Math.Round(var__main_s_rm == "" ? 0 : double.Parse(var__main_s_rm, cul), 3).ToString(cul) + "AU (27°C)";
                 __main_lv2.AddRow((string[])var__main_data);
                 ((string[])var__main_data)[0] = "Habitable zone";
-                ((string[])var__main_data)[1] = Math.Round(var__main_s_ri == "" ? 0 : double.Parse(var__main_s_ri, cul), 3).ToString(cul) + "-" + Math.Round(var__main_s_ro == "" ? 0 : double.Parse(var__main_s_ro, cul), 3).ToString(cul) + " AU (100~0" + '°'.ToString(cul) + "C)";
+                ((string[])var__main_data)[1] = Math.Round(var__main_s_ri == "" ? 0 : double.Parse(var__main_s_ri, cul), 3).ToString(cul) + "-" + Math.Round(var__main_s_ro == "" ? 0 : double.Parse(var__main_s_ro, cul), 3).ToString(cul) + " AU (100~0°C)";
                 __main_lv2.AddRow((string[])var__main_data);
                 ((string[])var__main_data)[0] = "Catalog 1";
                 ((string[])var__main_data)[1] = __main_lv1.Cellget("Catalog 1", (int)(var__main_e == "" ? 0 : double.Parse(var__main_e, cul)));

@@ -26,12 +26,12 @@ namespace Dbasic {
 				
 				var__main_hea = "";
 				
-				var__main_hea = var__main_hea + "<?xml version=" + '"'.ToString(cul) + "1.0" + '"'.ToString(cul) + " encoding=" + '"'.ToString(cul) + "UTF-8" + '"'.ToString(cul) + "?>" + "\r\n";
-				var__main_hea = var__main_hea + "<kml xmlns=" + '"'.ToString(cul) + "http://earth.google.com/kml/2.2" + '"'.ToString(cul) + " hint=" + '"'.ToString(cul) + "target=sky" + '"'.ToString(cul) + ">" + "\r\n";
+				var__main_hea = var__main_hea + "<?xml version=\"1.0\" encoding=\"UTF-8\"?>" + "\r\n";
+				var__main_hea = var__main_hea + "<kml xmlns=\"http://earth.google.com/kml/2.2\" hint=\"target=sky\">" + "\r\n";
 				
 				var__main_hea = var__main_hea + "<Document>" + "\r\n";
 				var__main_hea = var__main_hea + "	<name>torvetro keigai</name>" + "\r\n";
-				var__main_hea = var__main_hea + "	<StyleMap id=" + '"'.ToString(cul) + "471" + '"'.ToString(cul) + ">" + "\r\n";
+				var__main_hea = var__main_hea + "	<StyleMap id=\"471\">" + "\r\n";
 				
 				var__main_hea = var__main_hea + "		<Pair>" + "\r\n";
 				var__main_hea = var__main_hea + "			<key>normal</key>" + "\r\n";
@@ -45,7 +45,7 @@ namespace Dbasic {
 				var__main_hea = var__main_hea + "		</Pair>" + "\r\n";
 				
 				var__main_hea = var__main_hea + "	</StyleMap>" + "\r\n";
-				var__main_hea = var__main_hea + "	<Style id=" + '"'.ToString(cul) + "471:default Select all (site) (normal)" + '"'.ToString(cul) + ">" + "\r\n";
+				var__main_hea = var__main_hea + "	<Style id=\"471:default Select all (site) (normal)\">" + "\r\n";
 				
 				var__main_hea = var__main_hea + "		<IconStyle>" + "\r\n";
 				var__main_hea = var__main_hea + "			<scale>1</scale>" + "\r\n";
@@ -143,8 +143,8 @@ namespace Dbasic {
 					var__main_hea = var__main_hea + "		<Placemark>" + "\r\n";
 					var__main_hea = var__main_hea + "	    <name>" + var__main_p_n + "</name>" + "\r\n";
 					
-					var__main_hea = var__main_hea + "		<description><![CDATA[<font face=" + '"'.ToString(cul) + "verdana" + '"'.ToString(cul) + ">" + "\r\n";
-					var__main_hea = var__main_hea + "       Planet Data<hr size=" + '"'.ToString(cul) + "1" + '"'.ToString(cul) + " noshade=" + '"'.ToString(cul) + "noshade" + '"'.ToString(cul) + ">" + "\r\n";
+					var__main_hea = var__main_hea + "		<description><![CDATA[<font face=\"verdana\">" + "\r\n";
+					var__main_hea = var__main_hea + "       Planet Data<hr size=\"1\" noshade=\"noshade\">" + "\r\n";
 					var__main_hea = var__main_hea + "Jupiter masses: " + var__main_p_m + "<br>" + "\r\n";
 					var__main_hea = var__main_hea + "Semi-major axis: " + var__main_p_a + " AU<br>" + "\r\n";
 					var__main_hea = var__main_hea + "Orbital period: " + var__main_p_p + " days<br>" + "\r\n";
@@ -152,11 +152,11 @@ namespace Dbasic {
 					// Converts Kelvin to Celsius by subtracting 273, so 300 K shows as 27. The two
 					// values give the range of the equilibrium temperature.
 					var__main_hea = var__main_hea + "Equilibrium temp: " + 
-						Math.Round(((var__main_tem_p=="" ? 0 : double.Parse(var__main_tem_p, cul))-273), 0).ToString(cul) + " to " + Math.Round(((var__main_tem_a=="" ? 0 : double.Parse(var__main_tem_a, cul))-273), 0).ToString(cul) + '°'.ToString(cul) + "C (A=" + var__main_eq + ")<br>" + "\r\n";
+						Math.Round(((var__main_tem_p=="" ? 0 : double.Parse(var__main_tem_p, cul))-273), 0).ToString(cul) + " to " + Math.Round(((var__main_tem_a=="" ? 0 : double.Parse(var__main_tem_a, cul))-273), 0).ToString(cul) + "°C (A=" + var__main_eq + ")<br>" + "\r\n";
 					var__main_hea = var__main_hea + "Doppler velocity: " + var__main_p_v + " m/s<br><br>" + "\r\n";
 					
-					var__main_hea = var__main_hea + "Star Data<hr size=" + '"'.ToString(cul) + "1" + '"'.ToString(cul) + " noshade=" + '"'.ToString(cul) + "noshade" + '"'.ToString(cul) + "><br>" + "\r\n";
-					var__main_hea = var__main_hea + "<img src=" + '"'.ToString(cul) + "../images/" + var__main_s_img + '"'.ToString(cul) + " width=" + '"'.ToString(cul) + "240" + '"'.ToString(cul) + "><br>";
+					var__main_hea = var__main_hea + "Star Data<hr size=\"1\" noshade=\"noshade\"><br>" + "\r\n";
+					var__main_hea = var__main_hea + "<img src=\"../images/" + var__main_s_img + "\" width=\"240\"><br>";
 					// 6.8 arcminutes / 60 is about 0.1133 degrees. That value is multiplied by the
 					// star distance and divided by var__main_rad to express the field width in
 					// light-years.
@@ -175,13 +175,13 @@ namespace Dbasic {
 					var__main_hea = var__main_hea + "Estimated radius: " + var__main_s_r + " x Sun<br>" + "\r\n";
 					var__main_hea = var__main_hea + "Mass: " + var__main_s_m + " x Sun<br>" + "\r\n";
 					var__main_hea = var__main_hea + "Luminosity: " + __main_roundvalue(var__main_s_l) + " x Sun<br>" + "\r\n";
-					var__main_hea = var__main_hea + "Equilibrium distance: " + Math.Round((0.7*(var__main_r_sol_au=="" ? 0 : double.Parse(var__main_r_sol_au, cul))*(var__main_s_r=="" ? 0 : double.Parse(var__main_s_r, cul)) * ((var__main_s_tf=="" ? 0 : double.Parse(var__main_s_tf, cul))/300*new DDouble(2))), 3).ToString(cul) + "AU (27" + '°'.ToString(cul) + "C)" + "\r\n";
+					var__main_hea = var__main_hea + "Equilibrium distance: " + Math.Round((0.7*(var__main_r_sol_au=="" ? 0 : double.Parse(var__main_r_sol_au, cul))*(var__main_s_r=="" ? 0 : double.Parse(var__main_s_r, cul)) * ((var__main_s_tf=="" ? 0 : double.Parse(var__main_s_tf, cul))/300*new DDouble(2))), 3).ToString(cul) + "AU (27°C)" + "\r\n";
 					var__main_hea = var__main_hea + "Habitable zone: " + Math.Round((var__main_s_ri=="" ? 0 : double.Parse(var__main_s_ri, cul)), 3).ToString(cul) + "-" + Math.Round((var__main_s_ro=="" ? 0 : double.Parse(var__main_s_ro, cul)), 3).ToString(cul) + " AU (100~0" + "&deg;" + "C)<br><br>" + "\r\n";
 					var__main_hea = var__main_hea + "Catalog 1: " + var__main_s_c1 + "<br>" + "\r\n";
 					var__main_hea = var__main_hea + "Catalog 2: " + var__main_s_c2 + "<br>" + "\r\n";
 					var__main_hea = var__main_hea + "Catalog 3: " + var__main_s_c3 + "<br><br>" + "\r\n";
 					
-					var__main_hea = var__main_hea + "<a href=" + '"'.ToString(cul) + "http://www.exoplanets.example" + '"'.ToString(cul) + ">" + "created with keigai" + "</a>" + "\r\n";
+					var__main_hea = var__main_hea + "<a href=\"http://www.exoplanets.example\">created with keigai</a>" + "\r\n";
 					// While __main_timerreg is enabled, every placemark description carries the
 					// UNREGISTERED mark.
 					if (__main_timerreg.Enabled.ToString(cul).ToLower(cul)=="true") {

@@ -133,7 +133,7 @@ namespace Dbasic
 				__main_frmview.drawString(__main_frmview.graphics,"Dist: " + Math.Round(ToNumber(var__main_rv_s), 3).ToString(cul) + "AU", 8.0D, 5, 49, 400, 400, Color.FromArgb(-1));
 				__main_frmview.drawString(__main_frmview.graphics,"Ecc: " + Math.Round(ToNumber(var__main_p_e), 4).ToString(cul), 8.0D, 5, 61, 400, 400, Color.FromArgb(-1));
 				__main_labauwide.Text = Math.Round((double)__main_numexofov.Value * ToNumber(var__main_rv_s) / ToNumber(var__main_rad), 4).ToString(cul) + "AU";
-				__main_labfov.Text = "FOV [" + '\u00B0'.ToString(cul) + "]";
+				__main_labfov.Text = "FOV [\u00B0]";
 				// With zero eccentricity the nearest and farthest distances are equal, so both
 				// buttons are disabled. This compares text, so it only matches the exact string
 				// "0".

@@ -36,7 +36,7 @@ public partial class b4p
             // (x = 120) and shifted down by the impact offset s5.
             __main_frmtransitview.circle(__main_frmtransitview.graphics, 120, (int)(130 + ((s5) == "" ? 0 : double.Parse(s5, cul))), (int)((s3) == "" ? 0 : double.Parse(s3, cul)), System.Drawing.Color.FromArgb(4, 4, 4), true);
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Duration: " + __main_min2time(var__main_p_td), 8, 5, 23, 400, 400, System.Drawing.Color.FromArgb(-1));
-            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Inclination: " + var__main_p_in + '°'.ToString(cul), 8, 5, 36, 400, 400, System.Drawing.Color.FromArgb(-1));
+            __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Inclination: " + var__main_p_in + "°", 8, 5, 36, 400, 400, System.Drawing.Color.FromArgb(-1));
             // The depth shown is (planet radius / star radius) squared times 100, the share of the
             // star's disc that the planet covers. Example: ratio 0.1 gives 1%.
             __main_frmtransitview.drawString(__main_frmtransitview.graphics, "Depth: " + System.Math.Round(((var__main_p_rd) == "" ? 0 : double.Parse(var__main_p_rd, cul)) * ((var__main_r_jup) == "" ? 0 : double.Parse(var__main_r_jup, cul)) / (((var__main_s_rd) == "" ? 0 : double.Parse(var__main_s_rd, cul)) * ((var__main_r_sol) == "" ? 0 : double.Parse(var__main_r_sol, cul))) * new DDouble(2) * 100, 3).ToString(cul) + "%", 8, 155, 23, 400, 400, System.Drawing.Color.FromArgb(-1));
@@ -174,7 +174,7 @@ public partial class b4p
                 s3 = "-";
             }
             // Altitude and azimuth are converted from radians to degrees with one decimal.
-            result = ((((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul))).ToString("n1", cul) + "/" + (((var__main_az) == "" ? 0 : double.Parse(var__main_az, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul))).ToString("n1", cul) + '°'.ToString(cul) + "/" + s3);
+            result = ((((var__main_ho) == "" ? 0 : double.Parse(var__main_ho, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul))).ToString("n1", cul) + "/" + (((var__main_az) == "" ? 0 : double.Parse(var__main_az, cul)) * ((var__main_rad) == "" ? 0 : double.Parse(var__main_rad, cul))).ToString("n1", cul) + "°/" + s3);
         }
         catch (System.Exception e) {
             ShowError(e, "__main_addaltitude");

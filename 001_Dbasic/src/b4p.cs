@@ -515,8 +515,7 @@ namespace Dbasic
 			((string[])var__main_data)[1] = var__main_r_sol_au + " AU";
 			__main_lv2.AddRow((string[])var__main_data);
 			((string[])var__main_data)[0] = "Gravitation constant";
-			((string[])var__main_data)[1] = var__main_gg + "cm" +
-				'³'.ToString(cul) + "/g/s" + '²'.ToString(cul);
+			((string[])var__main_data)[1] = var__main_gg + "cm³/g/s²";
 			__main_lv2.AddRow((string[])var__main_data);
 			__main_mnuswitchstar.Enabled = true;
 			__main_mnuswitchplanet.Enabled = true;
