@@ -158,11 +158,11 @@ namespace Dbasic.EnhancedControls
 			get { return foreSurface != null; }
 			set
 			{
-				foreSurface = value ? new Bitmap(240, 270) : null;
+				foreSurface = value ? new Bitmap(surface.Width, surface.Height) : null;
 				foreGraphics = value ? Graphics.FromImage(foreSurface) : null;
 				if (value)
 				{
-					foreGraphics.FillRectangle(main.foreBrush, 0, 0, 240, 270);
+					foreGraphics.FillRectangle(main.foreBrush, 0, 0, surface.Width, surface.Height);
 				}
 				Invalidate();
 			}
@@ -175,7 +175,7 @@ namespace Dbasic.EnhancedControls
 			{
 				ImageAttributes attributes = new ImageAttributes();
 				attributes.SetColorKey(main.transColor, main.transColor);
-				e.Graphics.DrawImage(foreSurface, new Rectangle(0, 0, 240, 270), 0, 0, 240, 270, GraphicsUnit.Pixel, attributes);
+				e.Graphics.DrawImage(foreSurface, new Rectangle(Point.Empty, surface.Size), 0, 0, surface.Width, surface.Height, GraphicsUnit.Pixel, attributes);
 			}
 			base.OnPaint(e);
 		}

@@ -190,14 +190,11 @@ return "";
 }
 }
 /// <summary>
-/// A result of "7" is DialogResult.No. Setting cancelClose then keeps the form open, and nothing is
-/// saved.
+/// Answering No sets cancelClose, which keeps the form open, and nothing is saved.
 /// </summary>
 string __main_exitprogram(){
-string __local__main_exitprogram="";
 try{
-__local__main_exitprogram=((int)System.Windows.Forms.MessageBox.Show("Sure to close Keigai?", " Confirmation", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question, System.Windows.Forms.MessageBoxDefaultButton.Button1)).ToString(cul);
-if (LCompareEqual(__local__main_exitprogram, "7")) {
+if (System.Windows.Forms.MessageBox.Show("Sure to close Keigai?", " Confirmation", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question, System.Windows.Forms.MessageBoxDefaultButton.Button1) == System.Windows.Forms.DialogResult.No) {
 __main_frmexo.cancelClose=true;
 return "";
 }
