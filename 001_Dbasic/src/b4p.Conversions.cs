@@ -60,8 +60,8 @@ namespace Dbasic {
 					}
 				}
 			}
-			catch (System.Exception __catchVar0) {
-				ShowError(__catchVar0, "__main_degreede");
+			catch (System.Exception e) {
+				ShowError(e, "__main_degreede");
 				return "";}
 		}
 		/// <summary>
@@ -99,8 +99,8 @@ namespace Dbasic {
 					return "";
 				}
 			}
-			catch (System.Exception __catchVar1) {
-				ShowError(__catchVar1, "__main_juliandate");
+			catch (System.Exception e) {
+				ShowError(e, "__main_juliandate");
 				return "";}
 		}
 		/// <summary>
@@ -162,8 +162,8 @@ namespace Dbasic {
 					}
 				}
 			}
-			catch (System.Exception __catchVar3) {
-				ShowError(__catchVar3, "__main_sexagesimal2decimal");
+			catch (System.Exception e) {
+				ShowError(e, "__main_sexagesimal2decimal");
 				return "";}
 		}
 		/// <summary>
@@ -228,8 +228,8 @@ namespace Dbasic {
 					}
 				}
 			}
-			catch (System.Exception __catchVar4) {
-				ShowError(__catchVar4, "__main_riseset");
+			catch (System.Exception e) {
+				ShowError(e, "__main_riseset");
 				return "";}
 		}
 		/// <summary>
@@ -250,8 +250,8 @@ namespace Dbasic {
 					return ((var__main_a==""?0d:double.Parse(var__main_a, cul))*1/Math.Sqrt(1-(var__main_exp==""?0d:double.Parse(var__main_exp, cul))*(var__main_exp==""?0d:double.Parse(var__main_exp, cul)))).ToString(cul);
 				}
 			}
-			catch (System.Exception __catchVar5) {
-				ShowError(__catchVar5, "__main_doppler");
+			catch (System.Exception e) {
+				ShowError(e, "__main_doppler");
 				return "";}
 		}
 		/// <summary>
@@ -282,8 +282,8 @@ namespace Dbasic {
 					return "";
 				}
 			}
-			catch (System.Exception __catchVar6) {
-				ShowError(__catchVar6, "__main_cmbtransit_selectionchanged");
+			catch (System.Exception e) {
+				ShowError(e, "__main_cmbtransit_selectionchanged");
 				return "";}
 		}
 		/// <summary>
@@ -322,24 +322,24 @@ namespace Dbasic {
 					return "";
 				}
 			}
-			catch (System.Exception __catchVar7) {
-				ShowError(__catchVar7, "__main_saveinifile");
+			catch (System.Exception e) {
+				ShowError(e, "__main_saveinifile");
 				return "";}
 		}
 		/// <summary>
-		/// Downloads planet statistics. Errors raised before try7gosub is set go to ShowError.
-		/// Errors after it store the partial response in localVars, set err__main_mnupcount_click
-		/// to 1 and re-enter this method, which then takes the offline branch. The order of these
-		/// assignments is what routes the re-entry.
+		/// Downloads planet statistics. Errors raised before __local_errPointer is set go to
+		/// ShowError. Errors after it store the partial response in localVars, set
+		/// err__main_mnupcount_click to 1 and re-enter this method, which then takes the offline
+		/// branch. The order of these assignments is what routes the re-entry.
 		/// </summary>
 		private string __main_mnupcount_click() {
-			string var__main___err__ = "";
-			int try7gosub = 0;
+			string var__main_xml = "";
+			int __local_errPointer = 0;
 			try {
 				// Re-entry after a failed download: the response it left open is closed. The flag is
 				// cleared first, so a second failure inside this branch does not loop forever.
 				if (err__main_mnupcount_click > 0) {
-					var__main___err__ = localVars[0];
+					var__main_xml = localVars[0];
 					if (err__main_mnupcount_click == 1) {
 						err__main_mnupcount_click = 0;
 						if (__main_response.Value != null) {
@@ -358,7 +358,7 @@ namespace Dbasic {
 				Application.DoEvents();
 				// Only failures from here on count as "offline". Moving this line changes which
 				// errors fall back to saved data.
-				try7gosub = 1;
+				__local_errPointer = 1;
 				htControls.Remove("__main_request");
 				__main_request = new HTTP.WebRequest("http://planetquest.jpl.nasa.gov/atlas/xml/planetstats.cfm");
 				htControls.Add("__main_request", __main_request);
@@ -374,19 +374,19 @@ namespace Dbasic {
 				// GetResponse is the blocking network call, and it is the usual source of the
 				// fallback path.
 				__main_response.Value = __main_request.GetResponse();
-				var__main___err__ = __main_response.GetString();
+				var__main_xml = __main_response.GetString();
 				__main_response.Close();
-				var__main_pc[0] = __main_parsexml(var__main___err__,"<planetcount>");
-				var__main_pc[1] = __main_parsexml(var__main___err__,"<starcount>");
-				var__main_pc[2] = __main_parsexml(var__main___err__,"<mpscount>");
-				var__main_pc[3] = __main_parsexml(var__main___err__,"<earthcount>");
-				var__main_pc[4] = __main_parsexml(var__main___err__,"<lpname>");
-				var__main_pc[5] = __main_parsexml(var__main___err__,"<lpdistance>");
-				var__main_pc[6] = __main_parsexml(var__main___err__,"<lpsize>")+" x "+__main_parsexml(var__main___err__,"<lpsizecomp>");
-				var__main_pc[7] = __main_parsexml(var__main___err__,"<lporbit>");
+				var__main_pc[0] = __main_parsexml(var__main_xml,"<planetcount>");
+				var__main_pc[1] = __main_parsexml(var__main_xml,"<starcount>");
+				var__main_pc[2] = __main_parsexml(var__main_xml,"<mpscount>");
+				var__main_pc[3] = __main_parsexml(var__main_xml,"<earthcount>");
+				var__main_pc[4] = __main_parsexml(var__main_xml,"<lpname>");
+				var__main_pc[5] = __main_parsexml(var__main_xml,"<lpdistance>");
+				var__main_pc[6] = __main_parsexml(var__main_xml,"<lpsize>")+" x "+__main_parsexml(var__main_xml,"<lpsizecomp>");
+				var__main_pc[7] = __main_parsexml(var__main_xml,"<lporbit>");
 				// The thumbnail file name comes from the same XML, so its tag must be parsed from
 				// the same response string.
-				__main_getimage("http://planetquest.jpl.nasa.gov/atlas/images/"+__main_parsexml(var__main___err__,"<lpimagethm>"),"lpcur.jpg");
+				__main_getimage("http://planetquest.jpl.nasa.gov/atlas/images/"+__main_parsexml(var__main_xml,"<lpimagethm>"),"lpcur.jpg");
 				// Saved data is written only after a full successful parse. The offline branch
 				// relies on __main_readcurrentcount reading back this file.
 				__main_savecurrentcount();
@@ -394,14 +394,14 @@ namespace Dbasic {
 				System.Windows.Forms.Cursor.Current = Cursors.Default;
 				return "";
 			}
-			catch (System.Exception __catchVar8) {
-				if (try7gosub > 0) {
-					lastError = __catchVar8;
-					err__main_mnupcount_click=try7gosub;
-					localVars = new string[] {var__main___err__};
+			catch (System.Exception e) {
+				if (__local_errPointer > 0) {
+					lastError = e;
+					err__main_mnupcount_click=__local_errPointer;
+					localVars = new string[] {var__main_xml};
 					return __main_mnupcount_click();
 				}
-				ShowError(__catchVar8, "__main_mnupcount_click");
+				ShowError(e, "__main_mnupcount_click");
 				return "";}
 		}
 	}

@@ -167,23 +167,23 @@ namespace Dbasic {
         /// returns the albedo string, and __main_showplanetdata ignores that return value.
         /// </summary>
         string __main_equilibrium() {
-            string __main_albedo = "";
-            string __main_sfcst = "";
+            string var__main_albedo = "";
+            string var__main_sfcst = "";
             string result;
             try {
-                __main_albedo = "0.5";
+                var__main_albedo = "0.5";
                 // Factor (1 - albedo)^0.25 / 1.414. With albedo 0.5 this is 0.5^0.25 / 1.414, about
                 // 0.595. It is stored as a string and parsed again in the next two lines.
-                __main_sfcst = ((1 - (__main_albedo == "" ? 0 : double.Parse(__main_albedo, cul))) * new DDouble(0.25) / 1.414).ToString(cul);
+                var__main_sfcst = ((1 - (var__main_albedo == "" ? 0 : double.Parse(var__main_albedo, cul))) * new DDouble(0.25) / 1.414).ToString(cul);
                 // Aphelion temperature uses distance a*(1+e). The expression is sfcst *
                 // (R_star*r_sol_au / (a*(1+e)))^0.5 * Teff, that is Teff * (R/2a)^0.5 *
                 // (1 - albedo)^0.25. An empty semi-major axis parses as 0
                 // and makes the divisor 0, so the result comes out as Infinity rather than
                 // throwing.
-                var__main_tem_a = ((__main_sfcst == "" ? 0 : double.Parse(__main_sfcst, cul)) * ((var__main_s_r == "" ? 0 : double.Parse(var__main_s_r, cul)) * (var__main_r_sol_au == "" ? 0 : double.Parse(var__main_r_sol_au, cul)) / ((var__main_p_a == "" ? 0 : double.Parse(var__main_p_a, cul)) * (1 + (var__main_p_e == "" ? 0 : double.Parse(var__main_p_e, cul)))) * new DDouble(0.5)) * (var__main_s_tf == "" ? 0 : double.Parse(var__main_s_tf, cul))).ToString(cul);
+                var__main_tem_a = ((var__main_sfcst == "" ? 0 : double.Parse(var__main_sfcst, cul)) * ((var__main_s_r == "" ? 0 : double.Parse(var__main_s_r, cul)) * (var__main_r_sol_au == "" ? 0 : double.Parse(var__main_r_sol_au, cul)) / ((var__main_p_a == "" ? 0 : double.Parse(var__main_p_a, cul)) * (1 + (var__main_p_e == "" ? 0 : double.Parse(var__main_p_e, cul)))) * new DDouble(0.5)) * (var__main_s_tf == "" ? 0 : double.Parse(var__main_s_tf, cul))).ToString(cul);
                 // Perihelion temperature uses a*(1-e). With e = 1 the divisor is 0.
-                var__main_tem_p = ((__main_sfcst == "" ? 0 : double.Parse(__main_sfcst, cul)) * ((var__main_s_r == "" ? 0 : double.Parse(var__main_s_r, cul)) * (var__main_r_sol_au == "" ? 0 : double.Parse(var__main_r_sol_au, cul)) / ((var__main_p_a == "" ? 0 : double.Parse(var__main_p_a, cul)) * (1 - (var__main_p_e == "" ? 0 : double.Parse(var__main_p_e, cul)))) * new DDouble(0.5)) * (var__main_s_tf == "" ? 0 : double.Parse(var__main_s_tf, cul))).ToString(cul);
-                result = __main_albedo;
+                var__main_tem_p = ((var__main_sfcst == "" ? 0 : double.Parse(var__main_sfcst, cul)) * ((var__main_s_r == "" ? 0 : double.Parse(var__main_s_r, cul)) * (var__main_r_sol_au == "" ? 0 : double.Parse(var__main_r_sol_au, cul)) / ((var__main_p_a == "" ? 0 : double.Parse(var__main_p_a, cul)) * (1 - (var__main_p_e == "" ? 0 : double.Parse(var__main_p_e, cul)))) * new DDouble(0.5)) * (var__main_s_tf == "" ? 0 : double.Parse(var__main_s_tf, cul))).ToString(cul);
+                result = var__main_albedo;
             }
             catch(Exception ex) {
                 ShowError(ex, "__main_equilibrium");
@@ -273,7 +273,7 @@ namespace Dbasic {
         /// other letter gives "".
         /// </summary>
         string __main_getspectralcolor(string var__main_x) {
-            string __main_spcolor = "";
+            string var__main_spcolor = "";
             bool found;
             string spectralClass, result;
             try {
@@ -281,23 +281,23 @@ namespace Dbasic {
                 spectralClass = var__main_x;
                 while(true) {
                     if(spectralClass == "A") {
-                        __main_spcolor = Color.FromArgb(150, 200, 250).ToArgb().ToString(cul);
+                        var__main_spcolor = Color.FromArgb(150, 200, 250).ToArgb().ToString(cul);
                         found = true;
                     }
                     else if(spectralClass == "F") {
-                        __main_spcolor = Color.FromArgb(250, 250, 220).ToArgb().ToString(cul);
+                        var__main_spcolor = Color.FromArgb(250, 250, 220).ToArgb().ToString(cul);
                         found = true;
                     }
                     else if(spectralClass == "G") {
-                        __main_spcolor = Color.FromArgb(250, 250, 150).ToArgb().ToString(cul);
+                        var__main_spcolor = Color.FromArgb(250, 250, 150).ToArgb().ToString(cul);
                         found = true;
                     }
                     else if(spectralClass == "K") {
-                        __main_spcolor = Color.FromArgb(250, 215, 150).ToArgb().ToString(cul);
+                        var__main_spcolor = Color.FromArgb(250, 215, 150).ToArgb().ToString(cul);
                         found = true;
                     }
                     else if(spectralClass == "M") {
-                        __main_spcolor = Color.FromArgb(250, 125, 100).ToArgb().ToString(cul);
+                        var__main_spcolor = Color.FromArgb(250, 125, 100).ToArgb().ToString(cul);
                         found = true;
                     }
                     // An empty input is retried once as "0", which matches no class, so the result
@@ -308,7 +308,7 @@ namespace Dbasic {
                     }
                     break;
                 }
-                result = __main_spcolor;
+                result = var__main_spcolor;
             }
             catch(Exception ex) {
                 ShowError(ex, "__main_getspectralcolor");
@@ -342,15 +342,15 @@ namespace Dbasic {
         }
 
         string __main_hjd2jd() {
-            string __main_est = "";
+            string var__main_est = "";
             string result;
             try {
                 // Light-time correction in days. 0.0057755 d/AU multiplied by the Sun's distance
                 // and by the projection of the Sun direction onto the star's direction. Trig
                 // inputs are in radians, with ecliptic longitude l_sun, obliquity ep, and
                 // exo_ra/exo_de.
-                __main_est = ((-(0.0057755) * (var__main_r_sun == "" ? 0 : double.Parse(var__main_r_sun, cul)) * (Math.Cos((var__main_l_sun == "" ? 0 : double.Parse(var__main_l_sun, cul))) * Math.Cos((var__main_exo_ra == "" ? 0 : double.Parse(var__main_exo_ra, cul))) * Math.Cos((var__main_exo_de == "" ? 0 : double.Parse(var__main_exo_de, cul))) + Math.Sin((var__main_l_sun == "" ? 0 : double.Parse(var__main_l_sun, cul))) * (Math.Sin((var__main_ep == "" ? 0 : double.Parse(var__main_ep, cul))) * Math.Sin((var__main_exo_de == "" ? 0 : double.Parse(var__main_exo_de, cul))) + Math.Cos((var__main_ep == "" ? 0 : double.Parse(var__main_ep, cul))) * Math.Cos((var__main_exo_de == "" ? 0 : double.Parse(var__main_exo_de, cul))) * Math.Sin((var__main_exo_ra == "" ? 0 : double.Parse(var__main_exo_ra, cul))))))).ToString(cul);
-                result = __main_est;
+                var__main_est = ((-(0.0057755) * (var__main_r_sun == "" ? 0 : double.Parse(var__main_r_sun, cul)) * (Math.Cos((var__main_l_sun == "" ? 0 : double.Parse(var__main_l_sun, cul))) * Math.Cos((var__main_exo_ra == "" ? 0 : double.Parse(var__main_exo_ra, cul))) * Math.Cos((var__main_exo_de == "" ? 0 : double.Parse(var__main_exo_de, cul))) + Math.Sin((var__main_l_sun == "" ? 0 : double.Parse(var__main_l_sun, cul))) * (Math.Sin((var__main_ep == "" ? 0 : double.Parse(var__main_ep, cul))) * Math.Sin((var__main_exo_de == "" ? 0 : double.Parse(var__main_exo_de, cul))) + Math.Cos((var__main_ep == "" ? 0 : double.Parse(var__main_ep, cul))) * Math.Cos((var__main_exo_de == "" ? 0 : double.Parse(var__main_exo_de, cul))) * Math.Sin((var__main_exo_ra == "" ? 0 : double.Parse(var__main_exo_ra, cul))))))).ToString(cul);
+                result = var__main_est;
             }
             catch(Exception ex) {
                 ShowError(ex, "__main_hjd2jd");

@@ -111,9 +111,9 @@ namespace Dbasic {
 				
 				// An empty count gives an end value of 0. In all-planets mode the loop then covers
 				// only record 0.
-				var loopEnd9 = (var__main_exocounter=="" ? 0 : double.Parse(var__main_exocounter, cul));
-				double loopCounter9 = double.Parse(var__main_e, cul);
-				while (loopCounter9<=loopEnd9) {
+				var loopEnd = (var__main_exocounter=="" ? 0 : double.Parse(var__main_exocounter, cul));
+				double loopCounter = double.Parse(var__main_e, cul);
+				while (loopCounter<=loopEnd) {
 					
 					var__main_eq = "";
 					
@@ -217,8 +217,8 @@ namespace Dbasic {
 					if (LCompareEqual(var__main_all, "1")) {
 							((CStreamWriter)htStreams["_main_c1"]).WriteLine(var__main_hea);
 						var__main_hea = "";
-						loopCounter9 = double.Parse(var__main_e, cul)+1;
-						var__main_e = loopCounter9.ToString(cul);
+						loopCounter = double.Parse(var__main_e, cul)+1;
+						var__main_e = loopCounter.ToString(cul);
 					
 					} else {
 						break;

@@ -32,7 +32,7 @@ namespace Dbasic
 			string var__main_m = "";
 			string var__main_mon = "";
 			string var__main_luu = "";
-			string var__main_xxxx = "";
+			string var__main_fraction = "";
 			string var__main_xxx = "";
 			try
 			{
@@ -40,7 +40,7 @@ namespace Dbasic
 				// 2451545.5, so the whole day d1 is 2451545 and the fraction is 0.5.
 				var__main_d3 = (ToNumber(var__main_jdt) +  0.5).ToString(cul);
 				var__main_d1 = Math.Floor(ToNumber(var__main_d3)).ToString(cul);
-				var__main_xxxx = (ToNumber(var__main_d3) - ToNumber(var__main_d1)).ToString(cul);
+				var__main_fraction = (ToNumber(var__main_d3) - ToNumber(var__main_d1)).ToString(cul);
 				// The century leap-year correction applies only from day 2299161 onward. For
 				// 2451545, i = 15 and n = 2451545 + 1 + 15 - 3 = 2451558.
 				if (ToNumber(var__main_d1) >=  2299161)
@@ -60,7 +60,7 @@ namespace Dbasic
 				var__main_luu = Math.Floor(365.25 * ToNumber(var__main_xxx)).ToString(cul);
 				var__main_mon = Math.Floor((ToNumber(var__main_d2) - ToNumber(var__main_luu)) / 30.6001).ToString(cul);
 				// m is the day of the month plus the day fraction: 429 - 428 + 0.5 = 1.5.
-				var__main_m = (ToNumber(var__main_d2) - ToNumber(var__main_luu) - Math.Floor(30.6001 * ToNumber(var__main_mon)) + ToNumber(var__main_xxxx)).ToString(cul);
+				var__main_m = (ToNumber(var__main_d2) - ToNumber(var__main_luu) - Math.Floor(30.6001 * ToNumber(var__main_mon)) + ToNumber(var__main_fraction)).ToString(cul);
 				// The month counter runs from 4 to 15. Values above 13 are January and February,
 				// which belong to the next year; here mon 14 gives month 1 of year 2000.
 				if (ToNumber(var__main_mon) <=  13)

@@ -7,7 +7,7 @@ public partial class b4p
 /// </summary>
 string __main_getimage(string var__main_u, string var__main_f)
 {
-string __local__main_response = "";
+string __local__main_count = "";
 int __local_errPointer=0;
 string EnhancedReturnString;
 // On a failure after errPointer is set, the catch stores the state and calls this method again
@@ -17,7 +17,7 @@ string EnhancedReturnString;
 try{
 bool __local_resume=false;
 if (err__main_getimage>0) {
-__local__main_response=localVars[0];
+__local__main_count=localVars[0];
 if (err__main_getimage==1) {
 err__main_getimage=0;
 __local_resume=true;
@@ -54,12 +54,12 @@ htControls.Add("__main_writer",__main_writer);
 if(!CEnhancedObject.htShemotAzamim.Contains(__main_writer)){CEnhancedObject.htShemotAzamim.Add(__main_writer,"__main_writer");}
 // The buffer size must match the count passed to ReadBytes, or a read could run past the array.
 var__main_buffer=new byte[4096];
-__local__main_response=__main_reader.ReadBytes((byte[])var__main_buffer, 4096).ToString(cul);
-while (ToNumber(__local__main_response)>0d) {
+__local__main_count=__main_reader.ReadBytes((byte[])var__main_buffer, 4096).ToString(cul);
+while (ToNumber(__local__main_count)>0d) {
 // Only the count actually read is written, so a short last chunk (say 1000 bytes) leaves no stale
 // buffer bytes in the file.
-__main_writer.WriteBytes((byte[])var__main_buffer, 0, (int)ToNumber(__local__main_response));
-__local__main_response=__main_reader.ReadBytes((byte[])var__main_buffer, 4096).ToString(cul);
+__main_writer.WriteBytes((byte[])var__main_buffer, 0, (int)ToNumber(__local__main_count));
+__local__main_count=__main_reader.ReadBytes((byte[])var__main_buffer, 4096).ToString(cul);
 }
 // The stream must be closed and its key removed, because the next htStreams.Add with "_main_c1"
 // would throw on a duplicate key.
@@ -71,15 +71,15 @@ __main_response.Close();
 }
 EnhancedReturnString = "";
 }
-catch (System.Exception e349){
+catch (System.Exception e){
 if (__local_errPointer>0){
-lastError=e349;
+lastError=e;
 err__main_getimage=__local_errPointer;
-localVars=new string[]{__local__main_response};
+localVars=new string[]{__local__main_count};
 EnhancedReturnString=__main_getimage(var__main_u,var__main_f);
 }
 else {
-ShowError(e349, "__main_getimage");
+ShowError(e, "__main_getimage");
 EnhancedReturnString = "";
 }
 }
@@ -92,8 +92,8 @@ __main_labwhich.Left=0;
 var__main_rv_s=(ToNumber(var__main_p_a) * (1d - ToNumber(var__main_p_e))).ToString(cul);
 __main_drawview();
 }
-catch (System.Exception e349){
-ShowError(e349, "__main_buttexoperi_click");
+catch (System.Exception e){
+ShowError(e, "__main_buttexoperi_click");
 }
 return "";}
 /// <summary>
@@ -116,8 +116,8 @@ __local__main_atnq=(ToNumber(__local__main_atnq) + ToNumber(var__main_pi2)).ToSt
 }}
 var__main_ret=__local__main_atnq;
 }
-catch (System.Exception e354){
-ShowError(e354, "__main_atnq");
+catch (System.Exception e){
+ShowError(e, "__main_atnq");
 }
 return var__main_ret;}
 string __main_mnubacklight_click(){
@@ -131,8 +131,8 @@ __main_hard.BackLightNormal();
 }
 __main_mnubacklight.Checked=bool.Parse(var__main_backlight.ToLower(cul));
 }
-catch (System.Exception e356){
-ShowError(e356, "__main_mnubacklight_click");
+catch (System.Exception e){
+ShowError(e, "__main_mnubacklight_click");
 }
 return "";}
 string __main_mnugraph_click(){
@@ -140,8 +140,8 @@ try{
 __main_buttexograph_click();
 return "";
 }
-catch (System.Exception e357){
-ShowError(e357, "__main_mnugraph_click");
+catch (System.Exception e){
+ShowError(e, "__main_mnugraph_click");
 return "";
 }
 }
@@ -150,8 +150,8 @@ try{
 __main_generategsky("0");
 return "";
 }
-catch (System.Exception e358){
-ShowError(e358, "__main_mnusavegskyplacemark_click");
+catch (System.Exception e){
+ShowError(e, "__main_mnusavegskyplacemark_click");
 return "";
 }
 }
@@ -173,8 +173,8 @@ var__main_az=__main_atnq(__local__main_ho, __local__main_gx);
 var__main_ho=System.Math.Atan(ToNumber(__local__main_t) / System.Math.Sqrt(ToNumber(__local__main_ho) * ToNumber(__local__main_ho) + ToNumber(__local__main_gx) * ToNumber(__local__main_gx))).ToString(cul);
 var__main_ret="";
 }
-catch (System.Exception e370){
-ShowError(e370, "__main_azimuth");
+catch (System.Exception e){
+ShowError(e, "__main_azimuth");
 }
 return var__main_ret;}
 string __main_buttexosemi_click(){
@@ -184,8 +184,8 @@ var__main_rv_s=var__main_p_a;
 __main_drawview();
 return "";
 }
-catch (System.Exception e371){
-ShowError(e371, "__main_buttexosemi_click");
+catch (System.Exception e){
+ShowError(e, "__main_buttexosemi_click");
 return "";
 }
 }
@@ -204,8 +204,8 @@ __main_registerpath();
 __main_hard.GCCollect();
 return "";
 }
-catch (System.Exception e373){
-ShowError(e373, "__main_exitprogram");
+catch (System.Exception e){
+ShowError(e, "__main_exitprogram");
 return "";
 }
 }
@@ -216,8 +216,8 @@ try{
 // infinity or NaN.
 var__main_ret=System.Math.Round(ToNumber(var__main_x) * ToNumber(var__main_y) / ToNumber(var__main_rad), 1).ToString(cul);
 }
-catch (System.Exception e374){
-ShowError(e374, "__main_field2lightyears");
+catch (System.Exception e){
+ShowError(e, "__main_field2lightyears");
 }
 return var__main_ret;}
 string __main_savecurrentcount(){
@@ -232,8 +232,8 @@ System.GC.Collect();
 }
 return "";
 }
-catch (System.Exception e381){
-ShowError(e381, "__main_savecurrentcount");
+catch (System.Exception e){
+ShowError(e, "__main_savecurrentcount");
 return "";
 }
 }
@@ -392,15 +392,15 @@ __main_frmlocation.show();
 }
 EnhancedReturnString = "";
 }
-catch (System.Exception e400){
+catch (System.Exception e){
 if (__local_errPointer>0){
-lastError=e400;
+lastError=e;
 err__main_app_start=__local_errPointer;
 localVars=new string[]{__local__main_s9,__local__main_s2,__local__main_s6,__local__main_s3,__local__main_s7,__local__main_s0,__local__main_s4,__local__main_s8,__local__main_s1,__local__main_s5};
 EnhancedReturnString=__main_app_start();
 }
 else {
-ShowError(e400, "__main_app_start");
+ShowError(e, "__main_app_start");
 EnhancedReturnString = "";
 }
 }
@@ -412,8 +412,8 @@ __main_showplanetdata();
 __main_frmdetails.show();
 return "";
 }
-catch (System.Exception e401){
-ShowError(e401, "__main_butttransitdata_click");
+catch (System.Exception e){
+ShowError(e, "__main_butttransitdata_click");
 return "";
 }
 }
@@ -422,8 +422,8 @@ try{
 __main_plotmass("Rsun", " Star Radii Distribution","xS","1.1", "-8126332");
 return "";
 }
-catch (System.Exception e402){
-ShowError(e402, "__main_buttgradii_click");
+catch (System.Exception e){
+ShowError(e, "__main_buttgradii_click");
 return "";
 }
 }
@@ -448,8 +448,8 @@ var__main_p_vp=(ToNumber(var__main_p_vm) * System.Math.Sqrt((1d + ToNumber(var__
 // Path length of a circle of radius a times au.
 var__main_p_vl=(2d * ToNumber(var__main_pi) * ToNumber(var__main_p_a) * ToNumber(var__main_au)).ToString(cul);
 }
-catch (System.Exception e404){
-ShowError(e404, "__main_orbitgravity");
+catch (System.Exception e){
+ShowError(e, "__main_orbitgravity");
 }
 return "";}
 string __main_buttgmass_click(){
@@ -457,8 +457,8 @@ try{
 __main_plotmass("M [jup]", " Mass Distribution","Mj","1.5", "-65536");
 return "";
 }
-catch (System.Exception e405){
-ShowError(e405, "__main_buttgmass_click");
+catch (System.Exception e){
+ShowError(e, "__main_buttgmass_click");
 return "";
 }
 }
@@ -468,8 +468,8 @@ __main_showplanetdata();
 __main_frmdetails.show();
 return "";
 }
-catch (System.Exception e406){
-ShowError(e406, "__main_buttexodata_click");
+catch (System.Exception e){
+ShowError(e, "__main_buttexodata_click");
 return "";
 }
 }
@@ -493,8 +493,8 @@ var__main_sv=__main_numsv.Value.ToString(cul);
 var__main_deltat=((ToNumber(var__main_zt) + ToNumber(var__main_sv)) / 24d).ToString(cul);
 return "";
 }
-catch (System.Exception e407){
-ShowError(e407, "__main_computelocation");
+catch (System.Exception e){
+ShowError(e, "__main_computelocation");
 return "";
 }
 }

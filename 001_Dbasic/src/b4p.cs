@@ -54,7 +54,7 @@ namespace Dbasic
 		private string var__main_pi2 = "";
 		private string var__main_p_td = "";
 		private string var__main_s_rd = "";
-		private string var__main_pi4 = "";
+		private string var__main_halfpi = "";
 		private string var__main_r_jup = "";
 		private string var__main_gl = "";
 		private string var__main_sl = "";
@@ -432,8 +432,8 @@ namespace Dbasic
 			var__main_binary = new string[]{};
 			var__main_pi = "3.14159265358979";
 			var__main_pi2 = "6.28318530717958";
-			// pi divided by 2, so this holds about 1.5707963 despite its name.
-			var__main_pi4 = ((var__main_pi == "" ? 0 : System.Convert.ToDouble(var__main_pi,cul)) / 2D).ToString(cul);
+			// pi divided by 2, about 1.5707963.
+			var__main_halfpi = ((var__main_pi == "" ? 0 : System.Convert.ToDouble(var__main_pi,cul)) / 2D).ToString(cul);
 			var__main_rad = "57.2957795130824";
 			var__main_au = "149597870.691";
 			// 23.444 degrees divided by 57.2957795 degrees per radian gives about 0.40918, stored
@@ -534,20 +534,17 @@ namespace Dbasic
 		/// </summary>
 		private string __main_changefont()
 			{
-			string m1;
-			string m2;
-			string m3;
-			string m4;
-			string m5;
+			string index;
+			string name;
 			try {
 			var__main_controls = Other.GetControls("main","");
-			m2 = "0";
-			// The upper bound is read once, before the loop; m2 carries the same index as a string
-			// for the lookups.
-			for (double m3d = (((System.Array)var__main_controls).GetLength(0) - 1),m4d = (m2 == "" ? 0 : System.Convert.ToDouble(m2,cul));m4d <= m3d;m4d += 1)
+			index = "0";
+			// The upper bound is read once, before the loop; index carries the counter as a string for
+			// the lookups.
+			for (double last = (((System.Array)var__main_controls).GetLength(0) - 1),counter = (index == "" ? 0 : System.Convert.ToDouble(index,cul));counter <= last;counter += 1)
 				{
-				switch (Other.ControlType("main",(m3 = ((string[])var__main_controls)[
-					(int)((m2 == "" ? 0 : System.Convert.ToDouble(m2,cul)))]) == null ? "" : m3))
+				switch (Other.ControlType("main",(name = ((string[])var__main_controls)[
+					(int)((index == "" ? 0 : System.Convert.ToDouble(index,cul)))]) == null ? "" : name))
 					{
 					case "Form":
 					case "MenuItems":
@@ -561,12 +558,11 @@ namespace Dbasic
 					case "Table":
 					case "ImageButton":
 					case "CheckBox":
-						__main_flb.ChangeFont(CEnhancedObject.GetControlStringOrRef("main",(m5 = ((string[])var__main_controls)[
-							(int)((m2 == "" ? 0 : System.Convert.ToDouble(m2,cul)))]) == null ? "" : m5),"Tahoma");
-						((System.Windows.Forms.Control)htControls["_" + Other.FixRuntimeControlName(m3 == null ? "" : m3,"main").ToLower(cul)]).Font = new System.Drawing.Font(((System.Windows.Forms.Control)htControls["_" + Other.FixRuntimeControlName(m3 == null ? "" : m3,"main").ToLower(cul)]).Font.Name,(float)((((System.Windows.Forms.Control)htControls["_" + Other.FixRuntimeControlName(m3 == null ? "" : m3,"main").ToLower(cul)]).Font.Size - .5)),((System.Windows.Forms.Control)htControls["_" + Other.FixRuntimeControlName(m3 == null ? "" : m3,"main").ToLower(cul)]).Font.Style);
+						__main_flb.ChangeFont(CEnhancedObject.GetControlStringOrRef("main",name == null ? "" : name),"Tahoma");
+						((System.Windows.Forms.Control)htControls["_" + Other.FixRuntimeControlName(name == null ? "" : name,"main").ToLower(cul)]).Font = new System.Drawing.Font(((System.Windows.Forms.Control)htControls["_" + Other.FixRuntimeControlName(name == null ? "" : name,"main").ToLower(cul)]).Font.Name,(float)((((System.Windows.Forms.Control)htControls["_" + Other.FixRuntimeControlName(name == null ? "" : name,"main").ToLower(cul)]).Font.Size - .5)),((System.Windows.Forms.Control)htControls["_" + Other.FixRuntimeControlName(name == null ? "" : name,"main").ToLower(cul)]).Font.Style);
 						break;
 					}
-				m2 = ((m2 == "" ? 0 : System.Convert.ToDouble(m2,cul)) + 1).ToString(cul);
+				index = ((index == "" ? 0 : System.Convert.ToDouble(index,cul)) + 1).ToString(cul);
 				}
 			return "";
 			 } 
@@ -582,21 +578,21 @@ namespace Dbasic
 		/// </summary>
 		private string __main_min2time(string var__main_x)
 			{
-			string m2;
-			string m3;
-			string m5;
+			string hours;
+			string minutes;
+			string seconds;
 			try {
 			// Floor keeps whole hours. For negative input this rounds toward minus infinity, while
 			// the minute and second parts are later cut toward zero by the int cast.
-			m2 = System.Math.Floor(((var__main_x == "" ? 0 : System.Convert.ToDouble(var__main_x,cul)) / 60D)).ToString(cul);
-			m3 = ((((var__main_x == "" ? 0 : System.Convert.ToDouble(var__main_x,cul)) / 60D) - (m2 == "" ? 0 : System.Convert.ToDouble(m2,cul))) * 60).ToString(cul);
+			hours = System.Math.Floor(((var__main_x == "" ? 0 : System.Convert.ToDouble(var__main_x,cul)) / 60D)).ToString(cul);
+			minutes = ((((var__main_x == "" ? 0 : System.Convert.ToDouble(var__main_x,cul)) / 60D) - (hours == "" ? 0 : System.Convert.ToDouble(hours,cul))) * 60).ToString(cul);
 			// Seconds come from the fractional minutes. The int cast below truncates them, so 59.9
 			// s is shown as 59.
-			m5 = (((m3 == "" ? 0 : System.Convert.ToDouble(m3,cul)) - System.Math.Floor((m3 == "" ? 0 : System.Convert.ToDouble(m3,cul)))) * 60).ToString(cul);
+			seconds = (((minutes == "" ? 0 : System.Convert.ToDouble(minutes,cul)) - System.Math.Floor((minutes == "" ? 0 : System.Convert.ToDouble(minutes,cul)))) * 60).ToString(cul);
 			// Each "d2" part pads to two digits. Hours of 100 or more simply print more digits.
-			return (((int)(m2 == "" ? 0 : System.Convert.ToDouble(m2,cul))).ToString("d2",cul) +
-				"h" + ((int)(m3 == "" ? 0 : System.Convert.ToDouble(m3,cul))).ToString("d2",cul) + "m" +
-				((int)(m5 == "" ? 0 : System.Convert.ToDouble(m5,cul))).ToString("d2",cul) +
+			return (((int)(hours == "" ? 0 : System.Convert.ToDouble(hours,cul))).ToString("d2",cul) +
+				"h" + ((int)(minutes == "" ? 0 : System.Convert.ToDouble(minutes,cul))).ToString("d2",cul) + "m" +
+				((int)(seconds == "" ? 0 : System.Convert.ToDouble(seconds,cul))).ToString("d2",cul) +
 				"s"); } 
 			catch (System.Exception e) 
 				{ 
@@ -606,34 +602,34 @@ namespace Dbasic
 			}
 		private string __main_mnuabout_click()
 			{
-			string m1;
+			string text;
 			try {
-			m1 = "";
+			text = "";
 			if (cPPC == "true")
 				{
-				m1 = "Keigai for the Pocket PC\r\n";
+				text = "Keigai for the Pocket PC\r\n";
 				}
 			else
 				{
-				m1 = "Keigai for the Desktop\r\n";
+				text = "Keigai for the Desktop\r\n";
 				}
 			// exocount is treated as the last index, so one is added to get the planet count.
-			m1 += "Database of " + ((var__main_exocount == "" ? 0 : System.Convert.ToDouble(var__main_exocount,cul)) + 1).ToString(cul) + " planets\r\n";
-			m1 += "Version 0.62 Beta (as-is)\r\n\r\n";
-			m1 += "Sam Example\r\n";
-			m1 += "info@keigai-app.example\r\n";
-			m1 += "www.keigai-app.example/pocket/\r\n\r\n";
-			m1 += "Basic4PPC Ver 6.50\r\n";
-			m1 += ".NET Ver " + __main_hard.NetVersion + "\r\n\r\n";
-			m1 += "Exoplanet data courtesy\r\n";
-			m1 += "Extrasolar Planets Encyclopaedia\r\n";
-			m1 += "Oklo Corporation (transitsearch)\r\n\r\n";
-			m1 += "Star images courtesy\r\n";
-			m1 += "Digitized Sky Survey\r\n";
+			text += "Database of " + ((var__main_exocount == "" ? 0 : System.Convert.ToDouble(var__main_exocount,cul)) + 1).ToString(cul) + " planets\r\n";
+			text += "Version 0.62 Beta (as-is)\r\n\r\n";
+			text += "Sam Example\r\n";
+			text += "info@keigai-app.example\r\n";
+			text += "www.keigai-app.example/pocket/\r\n\r\n";
+			text += "Basic4PPC Ver 6.50\r\n";
+			text += ".NET Ver " + __main_hard.NetVersion + "\r\n\r\n";
+			text += "Exoplanet data courtesy\r\n";
+			text += "Extrasolar Planets Encyclopaedia\r\n";
+			text += "Oklo Corporation (transitsearch)\r\n\r\n";
+			text += "Star images courtesy\r\n";
+			text += "Digitized Sky Survey\r\n";
 			// The logo is drawn stretched from 15,15 to 47,47 on the form's drawing surface,
 			// before the form is shown.
 			__main_frmabout.drawImage(__main_frmabout.graphics,Other.GetBitmapFromString("keigai.gif"),15,15,47,47);
-			__main_lababout.Text = m1;
+			__main_lababout.Text = text;
 			__main_frmabout.show();
 			return ""; } 
 			catch (System.Exception e) 
