@@ -24,8 +24,6 @@ namespace Dbasic {
 				string var__main_long = "";
 				string var__main_lat = "";
 				
-				var__main_hea = "";
-				
 				var__main_hea = var__main_hea + "<?xml version=\"1.0\" encoding=\"UTF-8\"?>" + "\r\n";
 				var__main_hea = var__main_hea + "<kml xmlns=\"http://earth.google.com/kml/2.2\" hint=\"target=sky\">" + "\r\n";
 				

@@ -446,7 +446,6 @@ namespace Dbasic
 			var__main_m_jup = "1.8987919344e+30";
 			var__main_m_jupkg = "1.89879e+27";
 			var__main_m_sun = "1.9891e+33";
-			var__main_au = "149597870.691";
 			var__main_spd = "86400";
 			var__main_gg = "6.67259E-08";
 			var__main_ggm = "6.67259E-10";
@@ -471,8 +470,6 @@ namespace Dbasic
 		/// </summary>
 		private string __main_showunitsdata()
 			{
-			string ss;
-			string gg;
 			try {
 			__main_labdetails.Text = " Units";
 			__main_lv2.RemoveAllRows();
